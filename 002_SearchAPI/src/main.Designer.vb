@@ -78,18 +78,6 @@ Partial Class main
         '
         'ImageList1
         '
-        Me.ImageList1.ImageStream = CType(resources.GetObject("ImageList1.ImageStream"), System.Windows.Forms.ImageListStreamer)
-        Me.ImageList1.Images.SetKeyName(0, "7.ico")
-        Me.ImageList1.Images.SetKeyName(1, "3.ico")
-        Me.ImageList1.Images.SetKeyName(2, "4.ico")
-        Me.ImageList1.Images.SetKeyName(3, "5.ico")
-        Me.ImageList1.Images.SetKeyName(4, "6.ico")
-        Me.ImageList1.Images.SetKeyName(5, "8.ico")
-        Me.ImageList1.Images.SetKeyName(6, "10.ico")
-        Me.ImageList1.Images.SetKeyName(7, "11.ico")
-        Me.ImageList1.Images.SetKeyName(8, "12.ico")
-        Me.ImageList1.Images.SetKeyName(9, "13.ico")
-        Me.ImageList1.Images.SetKeyName(10, "9.ico")
         '
         'GroupBox1
         '

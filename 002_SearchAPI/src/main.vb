@@ -691,7 +691,7 @@ Public Class main
     End Sub
 
     Private Sub RichTextBox1_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles RichTextBox1.MouseUp
-        If e.Button = Windows.Forms.MouseButtons.Right Then
+        If e.Button = System.Windows.Forms.MouseButtons.Right Then
             Me.ContextMenuStrip1.Show(Me.RichTextBox1, New Point(e.X, e.Y))
         End If
     End Sub

@@ -229,6 +229,25 @@ Namespace Dialogs
       Private StringsForeBrush As SolidBrush
       Private LicenseRectangle As Rectangle
 
+      Public Sub New(ByVal About As Dialogs.About)
+          InitializeComponent()
+          refAbout = About
+          LicenseTextBrush = New SolidBrush(About._LicenseTextColor)
+          LabelsForeBrush = New SolidBrush(About._LabelsForeColor)
+          StringsForeBrush = New SolidBrush(About._StringsForeColor)
+          tFont = Font
+          SF = New System.Drawing.StringFormat
+          ' The licence text is clipped to this box, whose bottom is at y 271.
+          LicenseRectangle = New Rectangle(120, 116, 310, 155)
+          LinkLabel1.Text = About._eMail
+          LinkLabel2.Text = About._Site
+          If Not About.Image Is Nothing Then BackgroundImage = About.Image
+          Dim Lines As Integer
+          Using G As Graphics = CreateGraphics()
+              G.MeasureString(About._strAbout, Font, New SizeF(LicenseRectangle.Width, Integer.MaxValue), SF, 0, Lines)
+          End Using
+          VScrollBar1.Maximum = Lines
+      End Sub
 
 #Region " Events "
 
@@ -239,7 +258,7 @@ Namespace Dialogs
           Dispose()
       End Sub
 
-      Private Sub About_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+      Private Sub About_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseDown
           Cursor = Cursors.SizeAll
           ' Clips the cursor so the whole form stays inside the working area. For example, with a
           ' width of 1920, a form 470 wide, and a grab point 50 px from its left edge, the clip
@@ -257,7 +276,7 @@ Namespace Dialogs
           DrawMovedBorder()
       End Sub
 
-      Private Sub About_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+      Private Sub About_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseMove
           If e.Button = MouseButtons.Left Then
               ' Erases the frame at the old position before moving the outline.
               DrawMovedBorder()
@@ -267,7 +286,7 @@ Namespace Dialogs
           End If
       End Sub
 
-      Private Sub About_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+      Private Sub About_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseUp
           ' Erases the last outline before the form actually moves.
           DrawMovedBorder()
           Me.Cursor = Cursors.Default
@@ -282,7 +301,7 @@ Namespace Dialogs
           ControlPaint.DrawReversibleFrame(myRectangle, Color.Black, FrameStyle.Dashed)
       End Sub
 
-      Private Sub About2_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs)
+      Private Sub About2_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Me.Paint
           ' Captions use the labels brush at x 120, one row every 16 px. The values that follow
           ' are placed just after each caption's measured width.
           e.Graphics.DrawString(refAbout._strCodeAndDesign, tFont, LabelsForeBrush, 120, 16)

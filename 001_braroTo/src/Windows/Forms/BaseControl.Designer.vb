@@ -2,7 +2,7 @@ Namespace Windows.Forms
 Partial Class BaseControl
     Inherits System.Windows.Forms.UserControl
 
-    Protected Overridable Overloads Sub Dispose(ByVal disposing As Boolean)
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
         If disposing AndAlso components IsNot Nothing Then
             components.Dispose()
         End If

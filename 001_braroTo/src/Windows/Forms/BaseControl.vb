@@ -208,7 +208,7 @@ Namespace Windows.Forms
 #Region "Pintar Fundo"
 
     'Sobscrever a função OnPaintBackground
-    Protected Overridable Overloads Sub OnPaintBackground(ByVal pevent As System.Windows.Forms.PaintEventArgs)
+    Protected Overrides Sub OnPaintBackground(ByVal pevent As System.Windows.Forms.PaintEventArgs)
 
         'é melhor não comentar nada sobre este código, existem várias duplicidades e coisas mal feitas
         'isso aqui é essencial para o caso de contolar componentes como por exemplo: um groupBox, aí você para de 
@@ -254,7 +254,7 @@ Namespace Windows.Forms
 
     'sobrescrever a função e apresentar bugs sem resolução fica mais fácil.... acho que todos pensam assim, por isso 
     'ninguem sobre escreve...
-    Protected Overridable Overloads Sub OnPaint(ByVal e As System.Windows.Forms.PaintEventArgs)
+    Protected Overrides Sub OnPaint(ByVal e As System.Windows.Forms.PaintEventArgs)
         ' Base painting runs first so that the border, drawn afterwards, sits on top of everything
         ' the base class and Paint handlers put down.
         MyBase.OnPaint(e)     ''dessa forma o conteudo de trás deixa de existir evitando o efeito loop'''''
@@ -275,6 +275,60 @@ Namespace Windows.Forms
     Public Sub ForceDrawBorder(ByVal Color As System.Drawing.Color)
         ForceDrawBorderColor = Color
         BaseControl_DrawBorder(Color, CreateGraphics)
+    End Sub
+
+    ''' <summary>
+    ''' Draws the border in BorderColor, or, when it is Empty, in the colour the control's state
+    ''' asks for. With G Nothing it draws on a new surface of the control.
+    ''' </summary>
+    Protected Sub BaseControl_DrawBorder(ByVal BorderColor As Drawing.Color, ByVal G As Graphics)
+        If BorderColor.IsEmpty Then
+            If Not Enabled Then
+                BorderColor = _Border.DisabledColor
+            ElseIf cIsColorBorder AndAlso _Border.ColorBorderEnabled AndAlso CursorInRegion() Then
+                BorderColor = _Border.UnderCursorColor
+            ElseIf cIsColorBorder AndAlso _Border.ColorBorderEnabled AndAlso cIsFocused Then
+                BorderColor = _Border.ByFocusColor
+            Else
+                BorderColor = _Border.Color
+            End If
+        End If
+        If Not _Border.Enabled AndAlso Not (_Border.ForceShowBorderByFocus AndAlso cIsFocused) _
+           AndAlso Not (_Border.ForceShowBorderUnderCursor AndAlso CursorInRegion()) Then Exit Sub
+
+        Dim w As Integer = _Border.Width
+        Dim Rect As New Rectangle(w \ 2, w \ 2, Me.Width - w, Me.Height - w)
+        If w > 0 AndAlso Rect.Width > 0 AndAlso Rect.Height > 0 Then
+            Dim OwnGraphics As Boolean = G Is Nothing
+            If OwnGraphics Then G = CreateGraphics()
+            Dim BorderBrush As Brush
+            If Not _Border.Texture Is Nothing Then
+                BorderBrush = New TextureBrush(_Border.Texture, Drawing2D.WrapMode.Tile)
+            ElseIf _Border.LinerGradientDraw.Enabled Then
+                BorderBrush = New Drawing2D.LinearGradientBrush(ClientRectangle, _Border.LinerGradientDraw.StartColor, _Border.LinerGradientDraw.EndColor, _Border.LinerGradientDraw.Mode)
+            Else
+                BorderBrush = New SolidBrush(BorderColor)
+            End If
+            Dim BorderPen As New Pen(BorderBrush, w)
+            If _Border.Style = BorderStyleEnum.Custom Then
+                DCB._Graphics = G
+                DCB._Pen = BorderPen
+                DCB._Width = w
+                DCB._StaticWidth = _Border.Width
+                DCB._Rectangle = Rect
+                RaiseEvent DrawCustomBorder(Me, DCB)
+            Else
+                G.DrawRectangle(BorderPen, Rect)
+            End If
+            BorderPen.Dispose()
+            BorderBrush.Dispose()
+            If OwnGraphics Then G.Dispose()
+        End If
+
+        If BorderColor <> _GetBorderColor Then
+            _GetBorderColor = BorderColor
+            RaiseEvent ChangeBorderColor(Me, EventArgs.Empty)
+        End If
     End Sub
 #End Region
 

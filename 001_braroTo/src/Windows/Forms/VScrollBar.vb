@@ -208,6 +208,89 @@ Namespace Windows.Forms
         AddHandler Me.MouseEnter, AddressOf VScrollBar_MouseEnter
     End Sub
 
+    ''' <summary>
+    ''' Raises OwnerDraw for the track between the arrows; returns whether the base drawing stays.
+    ''' </summary>
+    Private Function RaiseBackgroundOwnerDraw(ByVal [Event] As OwnerDrawEventEnum, ByVal G As System.Drawing.Graphics) As Boolean
+        If _DrawStyle <> DrawStyleEnum.OwnerDraw Then Return True
+        With _OD
+            ._BaseDraw = True
+            ._ButtonEvent = VScrollBar.OwnerDrawButtonEventEnum.Background
+            ._Event = [Event]
+            ._Graphics = G
+            ._Rectangle = Me.ClientRectangle
+        End With
+        RaiseEvent OwnerDraw(Me, _OD)
+        Return _OD._BaseDraw
+    End Function
+
+    ''' <summary>
+    ''' A press on the track above or below the thumb pages toward the pointer until the thumb
+    ''' reaches it, as long as the button is held.
+    ''' </summary>
+    Private Sub VScrollBar_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        If e.Button <> MouseButtons.Left Then Exit Sub
+        If e.Y < ImageButton3.Top Then
+            ValueVector = -1
+        ElseIf e.Y >= ImageButton3.Top + ImageButton3.Height Then
+            ValueVector = 1
+        Else
+            ValueVector = 0
+            Exit Sub
+        End If
+        tempInt2 = Me.Height - ImageButton1.Height * 2 - 2 - ImageButton3.Height
+        If tempInt2 <= 0 Then tempInt2 = 1
+        LargeChangeLocate = CInt((e.Y - ImageButton3.Height \ 2 - ImageButton1.Height - 1) * (_Maximum - _Minimum - _LargeChange) / tempInt2) + _Minimum
+        DelayLoop = 0
+        LargeValueTimer.Start()
+        If ValueVector = 1 Then
+            RaiseEvent Scroll(Me, New ScrollEventArgs(ScrollEventType.LargeIncrement, _Value))
+        Else
+            RaiseEvent Scroll(Me, New ScrollEventArgs(ScrollEventType.LargeDecrement, _Value))
+        End If
+        If _DrawStyle = DrawStyleEnum.OwnerDraw Then RaiseBackgroundOwnerDraw(OwnerDrawEventEnum.MouseDown, Me.CreateGraphics)
+        Me.Invalidate()
+    End Sub
+
+    ''' <summary>
+    ''' A release before the repeat delay ran out counts as one LargeChange step.
+    ''' </summary>
+    Private Sub VScrollBar_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        If ValueVector = 0 Then Exit Sub
+        LargeValueTimer.Stop()
+        If DelayLoop < 8 Then
+            _Value = Math.Max(_Minimum, Math.Min(_Maximum - _LargeChange, _Value + _LargeChange * ValueVector))
+            CalculateScrollButtonHeightAndTop()
+        End If
+        DelayLoop = 0
+        ValueVector = 0
+        RaiseEvent ValueChanged(Me, EventArgs.Empty)
+        RaiseEvent Scroll(Me, New ScrollEventArgs(ScrollEventType.EndScroll, _Value))
+        Me.Invalidate()
+    End Sub
+
+    ''' <summary>
+    ''' While the track is held, its pressed side is filled with BackColorUnderLargeChange.
+    ''' </summary>
+    Private Sub VScrollBar_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs)
+        If Not RaiseBackgroundOwnerDraw(OwnerDrawEventEnum.Paint, e.Graphics) Then Exit Sub
+        If LargeValueTimer.Enabled Then
+            If ValueVector < 0 Then
+                e.Graphics.FillRectangle(LargeChangeBrush, 0, ImageButton1.Height, Me.Width, ImageButton3.Top - ImageButton1.Height)
+            ElseIf ValueVector > 0 Then
+                e.Graphics.FillRectangle(LargeChangeBrush, 0, ImageButton3.Top + ImageButton3.Height, Me.Width, ImageButton2.Top - ImageButton3.Top - ImageButton3.Height)
+            End If
+        End If
+    End Sub
+
+    Private Sub VScrollBar_MouseEnter(ByVal sender As Object, ByVal e As System.EventArgs)
+        If _DrawStyle = DrawStyleEnum.OwnerDraw Then RaiseBackgroundOwnerDraw(OwnerDrawEventEnum.MouseEnter, Me.CreateGraphics)
+    End Sub
+
+    Private Sub VScrollBar_MouseLeave(ByVal sender As Object, ByVal e As System.EventArgs)
+        If _DrawStyle = DrawStyleEnum.OwnerDraw Then RaiseBackgroundOwnerDraw(OwnerDrawEventEnum.MouseLeave, Me.CreateGraphics)
+    End Sub
+
 #End Region
 
 
@@ -435,11 +518,7 @@ Namespace Windows.Forms
 
         ImageButton3.Height = tempInt
 
-        If _Minimum < 0 Then
-            tempInt = _Minimum
-        Else
-            tempInt = 0
-        End If
+        tempInt = _Minimum
         ' The divisor is the number of positions the thumb can take, because Value never goes
         ' above Maximum - LargeChange. It is forced to 1 when that is zero, to avoid dividing by
         ' zero.
@@ -483,11 +562,7 @@ Namespace Windows.Forms
             End If
             ImageButton3.Top = tempInt
 
-            If _Minimum < 0 Then
-                tempInt2 = _Minimum
-            Else
-                tempInt2 = 0
-            End If
+            tempInt2 = _Minimum
 
             ' When the thumb fills the whole track there is nowhere to move, and this also avoids
             ' dividing by zero. The value snaps to the start of the range.
@@ -534,27 +609,27 @@ Namespace Windows.Forms
             DelayLoop = DelayLoop + 1
             Exit Sub
         End If
-        If ValueVector = 1 Then
+        If ValueVector > 0 Then
             If _Value >= _Maximum - _LargeChange Then
                 SmallLargeValueTimer.Stop()
                 _Value = _Maximum - _LargeChange
                 Exit Sub
             End If
-        ElseIf ValueVector = -1 Then
+        ElseIf ValueVector < 0 Then
             If _Value <= _Minimum Then
                 SmallLargeValueTimer.Stop()
                 _Value = _Minimum
                 Exit Sub
             End If
         End If
-        _Value = _Value + ValueVector
+        _Value = Math.Max(_Minimum, Math.Min(_Maximum - _LargeChange, _Value + ValueVector))
         CalculateScrollButtonHeightAndTop()
 
 
         RaiseEvent ValueChanged(Me, EventArgs.Empty)
-        If ValueVector = 1 Then
+        If ValueVector > 0 Then
             RaiseEvent Scroll(Me, New ScrollEventArgs(ScrollEventType.SmallIncrement, _Value))
-        ElseIf ValueVector = -1 Then
+        ElseIf ValueVector < 0 Then
             RaiseEvent Scroll(Me, New ScrollEventArgs(ScrollEventType.SmallDecrement, _Value))
         End If
     End Sub
@@ -606,12 +681,7 @@ Namespace Windows.Forms
         ' has already stepped and nothing more is added.
         If DelayLoop < 8 Then
             DelayLoop = 0
-            If ValueVector = 1 Then
-                If _Value >= _Maximum - _LargeChange Then ValueVector = 0
-            ElseIf ValueVector = -1 Then
-                If _Value <= _Minimum Then ValueVector = 0
-            End If
-            _Value = _Value + ValueVector
+            _Value = Math.Max(_Minimum, Math.Min(_Maximum - _LargeChange, _Value + ValueVector))
             CalculateScrollButtonHeightAndTop()
             RaiseEvent ValueChanged(Me, EventArgs.Empty)
         End If
