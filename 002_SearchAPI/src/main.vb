@@ -50,6 +50,8 @@ Public Class main
     Private Sub main_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         Dim group As String = "Global"
         ' These keys and groups must match the ones read back in Form1_Load.
+        ' Nothing is saved when the program stopped at start for want of a language file.
+        If XMLres Is Nothing Then Exit Sub
         XMLres.MainNode.SetValue(group, "CB1", Me.ToolStripComboBox1.SelectedIndex)
         XMLres.MainNode.SetValue(group, "B6", Me.ToolStripButton6.Checked)
         XMLres.MainNode.SetValue(group, "B7", Me.ToolStripButton7.Checked)
@@ -62,7 +64,6 @@ Public Class main
 
     Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Popup = New Popup(Me)
-        CreateXMLres()
         Dim group As String = "Global"
 
         'Создание языкового меню
@@ -74,7 +75,9 @@ Public Class main
         If Res.GetCountLanguage = 0 Then
             MsgBox("Error! Any file with language in folder Language is not found." & vbNewLine & "Performance of the program will be interrupted!", MsgBoxStyle.Critical)
             Me.Close()
+            Exit Sub
         End If
+        CreateXMLres()
 
         Dim langName As String() = Res.GetAllLanguageNames
         langMenu = New ToolStripDropDownMenu
@@ -93,6 +96,7 @@ Public Class main
         'Инициализация
         Me.ToolStripButton6.Checked = Convert.ToBoolean(XMLres.MainNode.GetValue(group, "B6", True))
         Me.ToolStripButton7.Checked = Convert.ToBoolean(XMLres.MainNode.GetValue(group, "B7", True))
+        Me.RichTextBox1.WordWrap = Me.ToolStripButton7.Checked
         Me.ToolStripButton8.Checked = Convert.ToBoolean(XMLres.MainNode.GetValue(group, "B8", False))
         Me.ToolStripButton9.Checked = Convert.ToBoolean(XMLres.MainNode.GetValue(group, "B9", True))
         fontRTB = CType(XMLres.MainNode.GetValue(group, "RTB1", Me.RichTextBox1.Font), System.Drawing.Font)
@@ -224,7 +228,7 @@ Public Class main
         Dim reOptions As RegexOptions
         Dim Code As String = ""
 
-        If Me.ToolStripButton1.Checked Then
+        If Me.ToolStripButton6.Checked Then
             reOptions = RegexOptions.IgnoreCase Or RegexOptions.Multiline
 
         Else
@@ -237,7 +241,7 @@ Public Class main
         Select Case Me.ComboBox1.SelectedIndex
             Case 0
                 ' The typed ComboBox4 text becomes part of the pattern. Matching ignores case only
-                ' while ToolStripButton1 is checked.
+                ' while ToolStripButton6 is checked.
                 temp = Regex.Match(SelectedDocument, "^Declare Function " & Me.ComboBox4.Text & "\s[^\n]+\n", reOptions).Value
                 SelectedType = temp
                 If Me.ToolStripButton9.Checked Then
@@ -249,7 +253,7 @@ Public Class main
                     Code = SearghLinks(temp) & temp & ChrW(12) & ChrW(12)
                 End If
 
-                Code = Regex.Replace(Code, " (" & Me.ComboBox4.Text & ") Lib", "\ \highlight3 $1\highlight0 \ Lib")
+                Code = Regex.Replace(Code, " (" & Me.ComboBox4.Text & ") Lib", " \highlight3 $1\highlight0  Lib")
 
             Case 1
                 temp = Regex.Match(SelectedDocument, "^Declare Sub " & Me.ComboBox4.Text & "\s[^\n]+\n", reOptions).Value
@@ -261,7 +265,7 @@ Public Class main
                     Code = SearghLinks(temp) & temp & ChrW(12) & ChrW(12)
                 End If
 
-                Code = Regex.Replace(Code, " (" & Me.ComboBox4.Text & ") Lib", "\ \highlight3 $1\highlight0 \ Lib")
+                Code = Regex.Replace(Code, " (" & Me.ComboBox4.Text & ") Lib", " \highlight3 $1\highlight0  Lib")
 
             Case 2
                 ' A Type block is its header line plus the following lines that start with
@@ -289,7 +293,7 @@ Public Class main
             Case Else
                 Code = Regex.Match(SelectedDocument, "^Const " & Me.ComboBox4.Text & "\s[^\n]*\n", reOptions).Value
                 SelectedType = Code
-                Code = Regex.Replace(Code, "(Const )(" & Me.ComboBox4.Text & ")\s", "$1\highlight3 $2\highlight0 \ ")
+                Code = Regex.Replace(Code, "(Const )(" & Me.ComboBox4.Text & ")\s", "$1\highlight3 $2\highlight0  ")
 
         End Select
 
@@ -306,7 +310,7 @@ Public Class main
         ' and is built from Size + Height; for example, 8.25 + 13 = 21.25 gives \fs21, which is
         ' 10.5 pt.
         Code = "{\rtf1\ansi\deff0{\fonttbl{\f0\fswiss\fcharset204{\*\fname " & _
-            fontRTB.Name & ";}Courier New CYR;}}" & vbNewLine & _
+            fontRTB.Name & ";}" & fontRTB.Name & ";}}" & vbNewLine & _
             "{\colortbl ;\red0\green0\blue255;\red200\green0\blue0;\red255\green255\blue220;}" & vbNewLine & _
             "\viewkind4\uc1\pard\lang1049\f0\cf0\fs" & Convert.ToString(Convert.ToInt32(fontRTB.Size + fontRTB.Height)) & vbNewLine & Code & "}"
 
@@ -341,6 +345,8 @@ Public Class main
         ' Must run after the keyword colouring, because " As" has already become "\cf1  As\cf0 ";
         ' the optional group skips that inserted \cf0 and colours the following type name.
         Code = Regex.Replace(Code, "(As(\\cf. )?)( [A-Za-z0-9_]+)", "$1\cf2 $3\cf0 ")
+        ' The ChrW(12) line markers become paragraph breaks.
+        Code = Code.Replace(ChrW(12), "\par ")
         ' Resets the scroll bars before the new RTF is loaded.
         Me.RichTextBox1.ScrollBars = RichTextBoxScrollBars.None
         Me.RichTextBox1.ScrollBars = RichTextBoxScrollBars.ForcedBoth
@@ -357,9 +363,9 @@ Public Class main
         CorrectCode = Regex.Replace(CorrectCode, "^(Declare )", "$1" & Me.ComboBox2.Text & " ", RegexOptions.Multiline)
         If Me.ComboBox1.SelectedIndex < 2 Then
             ' After the closing quote of the Lib or Alias string and the opening bracket, a first
-            ' parameter without ByVal gets ByRef. The next line does the same for every later
-            ' parameter.
-            CorrectCode = Regex.Replace(CorrectCode, "((" & Chr(34) & " \()(?!ByVal ))", "$1ByRef ")
+            ' parameter without ByVal gets ByRef; an empty list gets nothing. The next line does the
+            ' same for every later parameter.
+            CorrectCode = Regex.Replace(CorrectCode, "((" & Chr(34) & " \()(?!ByVal |\)))", "$1ByRef ")
             CorrectCode = Regex.Replace(CorrectCode, ", (?!ByVal)", ", ByRef ")
         End If
         ' This must run before the " Any" rename on the next line, which removes the "As Any" this
@@ -658,6 +664,11 @@ Public Class main
         Me.ToolStripButton9.ToolTipText = Res.GetString("9")
         Me.ToolStripComboBox1.ToolTipText = Res.GetString("10")
 
+        'Статус бар
+        ' Read before the list refill below, which writes them into the status bar.
+        Lang.AllSerghed = Res.GetString("10", Lang_G)
+        Lang.FoundOnFilter = Res.GetString("11")
+
         'Комбобокс
         j = Me.ToolStripComboBox1.SelectedIndex
         With Me.ToolStripComboBox1
@@ -677,10 +688,6 @@ Public Class main
         Me.GroupBox1.Text = Res.GetString("3")
         Me.GroupBox2.Text = Res.GetString("6")
         Me.GroupBox3.Text = Res.GetString("7")
-
-        'Статус бар
-        Lang.AllSerghed = Res.GetString("10", Lang_G)
-        Lang.FoundOnFilter = Res.GetString("11")
 
         'ContextMenu
         Me.ToolStripMenuItem10.Text = Res.GetString("10", Lang_M)
@@ -736,7 +743,7 @@ Public Class main
         End With
     End Sub
 
-    Private Sub ToolStripMenuItem4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem4.Click
+    Private Sub ToolStripMenuItem4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem4.Click, ToolStripMenuItem13.Click
         Me.Close()
     End Sub
 
@@ -768,17 +775,17 @@ Public Class main
         End If
     End Sub
 
-    Private Sub ToolStripButton1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolStripButton1.Click
+    Private Sub ToolStripButton1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolStripButton1.Click, ToolStripMenuItem10.Click
         ' The ChrW(12) markers are removed before copying the bare declaration.
         SelectedType = Regex.Replace(SelectedType, ChrW(12), "")
         AddInClipboard(SelectedType)
     End Sub
 
-    Private Sub ToolStripButton2_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolStripButton2.Click
+    Private Sub ToolStripButton2_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolStripButton2.Click, ToolStripMenuItem11.Click
         AddInClipboard(Me.RichTextBox1.Text)
     End Sub
 
-    Private Sub ToolStripButton3_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolStripButton3.Click
+    Private Sub ToolStripButton3_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolStripButton3.Click, ToolStripMenuItem12.Click
         If Me.RichTextBox1.SelectedText = "" Then Exit Sub
 
         AddInClipboard(Me.RichTextBox1.SelectedText)

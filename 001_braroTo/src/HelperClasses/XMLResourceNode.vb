@@ -360,11 +360,11 @@ Namespace HelperClasses
                     Case "Byte"
                         retObject = Convert.ToByte(attr2.Value)
                     Case "Font"
-                        ' Expects "Name Size Style". Match groups 0, 1 and 2 become the font name,
-                        ' size and style, so "Tahoma 8 0" gives Tahoma, size 8, Regular. A missing
-                        ' group or a bad number throws inside the Try and yields the default.
-                        Dim GroupList As MatchCollection = Regex.Matches(attr2.Value, "(\w|\,)+")
-                        Dim newFont As New System.Drawing.Font(GroupList(0).Value, Convert.ToSingle(GroupList(1).Value), CType(Convert.ToInt32(GroupList(2).Value), System.Drawing.FontStyle))
+                        ' Expects "Name Size Style": the last two words are the size and style, all
+                        ' before them the name, so "Courier New 8.25 0" gives Courier New, size
+                        ' 8.25, Regular. A bad number throws inside the Try and yields the default.
+                        Dim GroupList As GroupCollection = Regex.Match(attr2.Value, "^(.+) (\S+) (\d+)$").Groups
+                        Dim newFont As New System.Drawing.Font(GroupList(1).Value, Convert.ToSingle(GroupList(2).Value), CType(Convert.ToInt32(GroupList(3).Value), System.Drawing.FontStyle))
                         retObject = newFont
                     Case "Color"
                         ' Round-trips the signed ARGB integer. Opaque white is stored as -1.

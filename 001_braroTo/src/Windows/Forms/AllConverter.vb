@@ -19,7 +19,7 @@ Namespace Windows.Forms
 #End Region
 #Region "PROPERTIES OVERRIDES"
 
-    Public Overridable Function ConvertTo(ByVal context As ITypeDescriptorContext, ByVal culture As System.Globalization.CultureInfo, ByVal value As Object, ByVal destinationType As Type) As Object
+    Public Overrides Function ConvertTo(ByVal context As ITypeDescriptorContext, ByVal culture As System.Globalization.CultureInfo, ByVal value As Object, ByVal destinationType As Type) As Object
       Return Nothing
     End Function
 #End Region

@@ -201,14 +201,40 @@ Namespace Windows.Forms
 #Region "Base Data & Imports"
 
 		Private _SF As StringFormat
-		Private Sub ImageButton_Resize(ByVal sender As Object, ByVal e As EventArgs)
+
+		''' <summary>
+		''' Sets the values that the DefaultValue attributes name.
+		''' </summary>
+		Public Sub New()
+			InitializeComponent()
+			_SF = New StringFormat
+			_SF.Alignment = StringAlignment.Center
+			_SF.LineAlignment = StringAlignment.Center
+			_OwnerDrawText = New ImageButtonOwnerDrawTextEvent
+			_OffsetTextOnPush = New Point(1, 1)
+			_PushTextColor = Color.Black
+			_NormalTextColor = Color.Black
+			_MouseEnterBackcolor = Color.Transparent
+			_MouseEnterTextColor = Color.Transparent
+			_ShowBackgroundImage = True
+			_ShowImage = True
+			_ImageRectangle = New Rectangle(0, 0, 16, 16)
+			_OldColorInBackgroundImage = Color.Transparent
+			_NewColorInBackgroundImage = Color.Transparent
+			_CutColorInBackgroundImage = Color.Black
+			_SetGammaInBackgroundImage = 1.0F
+			_NormalBackColor = SystemColors.Control
+			_PushBackColor = SystemColors.Control
+		End Sub
+
+		Private Sub ImageButton_Resize(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Resize
 			' Refresh invalidates and also paints at once, so the new size is drawn before
 			' returning rather than waiting for the next paint cycle.
 			Me.Refresh()
 
 		End Sub
 
-		Private Sub ImageButton_Load(ByVal sender As Object, ByVal e As EventArgs)
+		Private Sub ImageButton_Load(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Load
 			' UserPaint, AllPaintingInWmPaint and OptimizedDoubleBuffer work together. Painting
 			' happens in one pass into an off-screen buffer, with no separate background erase,
 			' which keeps the redraw from flickering.
@@ -508,7 +534,7 @@ Namespace Windows.Forms
 		''' <summary>
 		''' The sender is replaced with Me and the original arguments are passed through unchanged.
 		''' </summary>
-		Private Sub ImageButton_BackgroundImageChanged(ByVal sender As Object, ByVal e As EventArgs)
+		Private Sub ImageButton_BackgroundImageChanged(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.BackgroundImageChanged
 			RaiseEvent BackgroundTextureChanged(Me, e)
 		End Sub
 #End Region
@@ -542,12 +568,12 @@ Namespace Windows.Forms
 		''' <summary>
 		''' IsMouseEnter is only a flag. The invalidate lets the next paint pick the hover state.
 		''' </summary>
-		Private Sub ImageButton_MouseEnter(ByVal sender As Object, ByVal e As EventArgs)
+		Private Sub ImageButton_MouseEnter(ByVal sender As Object, ByVal e As EventArgs) Handles Me.MouseEnter
 			IsMouseEnter = True
 			Me.Invalidate()
 		End Sub
 
-		Private Sub ImageButton_MouseLeave(ByVal sender As Object, ByVal e As EventArgs)
+		Private Sub ImageButton_MouseLeave(ByVal sender As Object, ByVal e As EventArgs) Handles Me.MouseLeave
 			IsMouseEnter = False
 			Me.Invalidate()
 		End Sub
@@ -575,7 +601,7 @@ Namespace Windows.Forms
 		End Sub
 
 		Public Shadows Event [MouseUp] As System.Windows.Forms.MouseEventHandler
-		Protected Overridable Overloads Sub OnMouseUp(ByVal e As System.Windows.Forms.MouseEventArgs)
+		Protected Overrides Sub OnMouseUp(ByVal e As System.Windows.Forms.MouseEventArgs)
 
 			If e.Button = MouseButtons.Left Then
 				' The state is set back to Normal before MouseUp is raised, so handlers read the
@@ -585,6 +611,96 @@ Namespace Windows.Forms
 				RaiseEvent MouseUp(Me, e)
 			End If
 
+		End Sub
+
+		''' <summary>
+		''' Paints the state's back colour and background image, the icon and the text, then lets
+		''' the base class raise Paint and draw the border on top.
+		''' </summary>
+		Protected Overrides Sub OnPaint(ByVal e As System.Windows.Forms.PaintEventArgs)
+			Dim G As Graphics = e.Graphics
+			Dim Pushed As Boolean = ButtonEvent = StateEventEnum.Push OrElse _ByForcePushButton
+			Dim Back As Color = _NormalBackColor
+			Dim BackImage As Image = _NormalImage
+			Dim TextColor As Color = _NormalTextColor
+			If Pushed Then
+				Back = _PushBackColor
+				If Not _PushImage Is Nothing Then BackImage = _PushImage
+				TextColor = _PushTextColor
+			ElseIf IsMouseEnter Then
+				' Transparent, the default, leaves the normal colour.
+				If _MouseEnterBackcolor <> Color.Transparent Then Back = _MouseEnterBackcolor
+				If Not _MouseEnterBackgroundImage Is Nothing Then BackImage = _MouseEnterBackgroundImage
+				If _MouseEnterTextColor <> Color.Transparent Then TextColor = _MouseEnterTextColor
+			End If
+			If BackImage Is Nothing Then BackImage = MyBase.BackgroundImage
+			Using BackBrush As New SolidBrush(Back)
+				G.FillRectangle(BackBrush, ClientRectangle)
+			End Using
+
+			If _ShowBackgroundImage AndAlso Not BackImage Is Nothing Then
+				Dim o As Rectangle = _OffsetBackgroundImageRectangle
+				Dim ImageRect As New Rectangle(o.X, o.Y, Width - o.X - o.Width, Height - o.Y - o.Height)
+				If Pushed Then ImageRect.Offset(_OffsetBackgroundImageOnPush)
+				Using Rotated As Image = CType(BackImage.Clone(), Image), Attributes As New ImageAttributes
+					Select Case _BackgroundImageRotate
+						Case RotateEnum.GoOnTo_90 : Rotated.RotateFlip(RotateFlipType.Rotate90FlipNone)
+						Case RotateEnum.GoOnTo_180 : Rotated.RotateFlip(RotateFlipType.Rotate180FlipNone)
+						Case RotateEnum.GoOnTo_270 : Rotated.RotateFlip(RotateFlipType.Rotate270FlipNone)
+					End Select
+					Attributes.SetGamma(_SetGammaInBackgroundImage)
+					If _AllowReplaceColorInBackgroundImage Then
+						Dim Map As New ColorMap
+						Map.OldColor = _OldColorInBackgroundImage
+						Map.NewColor = _NewColorInBackgroundImage
+						Attributes.SetRemapTable(New ColorMap() {Map})
+					End If
+					If _AllowCutColorInBackgroundImage Then Attributes.SetColorKey(_CutColorInBackgroundImage, _CutColorInBackgroundImage)
+					RaiseEvent BackgroundImageAttributes(Me, Attributes)
+					G.DrawImage(Rotated, ImageRect, 0, 0, Rotated.Width, Rotated.Height, GraphicsUnit.Pixel, Attributes)
+				End Using
+			End If
+
+			Dim State As GraphicsState = G.Save()
+			Dim Angle As Integer = CInt(_TextAndImageRotate) * 90
+			If _TextAndImageRotate = CustomRotateEnum.GoOnTo_Castom Then Angle = _TextAndImageCustomRotate
+			If Angle <> 0 Then
+				G.TranslateTransform(Width / 2.0F, Height / 2.0F)
+				G.RotateTransform(Angle)
+				G.TranslateTransform(-Width / 2.0F, -Height / 2.0F)
+			End If
+			If _ShowImage AndAlso Not _Image Is Nothing Then
+				Dim IconRect As Rectangle = _ImageRectangle
+				If Pushed Then IconRect.Offset(_OffsetImageOnPush)
+				G.DrawImage(_Image, IconRect)
+			End If
+
+			Dim TextOffset As Point = _OffsetText
+			If Pushed Then TextOffset.Offset(_OffsetTextOnPush)
+			Dim TextFont As Font = Font
+			Dim TextBrush As Brush = New SolidBrush(TextColor)
+			If _DrawText = DrawStyleEnum.OwnerDraw Then
+				With _OwnerDrawText
+					.Graphics = G
+					._ButtonEvent = ButtonEvent
+					.Font = TextFont
+					.TextBrush = TextBrush
+					.OffsetText = _OffsetText
+					.OffsetTextOnPush = _OffsetTextOnPush
+				End With
+				RaiseEvent OwnerDrawText(Me, _OwnerDrawText)
+				TextFont = _OwnerDrawText.Font
+				TextBrush = _OwnerDrawText.TextBrush
+				TextOffset = _OwnerDrawText.OffsetText
+				If Pushed Then TextOffset.Offset(_OwnerDrawText.OffsetTextOnPush)
+			End If
+			' A handler that takes the brush away draws the text itself, or none.
+			If Not TextBrush Is Nothing AndAlso Text <> "" Then
+				G.DrawString(Text, TextFont, TextBrush, New RectangleF(TextOffset.X, TextOffset.Y, Width, Height), _SF)
+			End If
+			G.Restore(State)
+
+			MyBase.OnPaint(e)
 		End Sub
 
 

@@ -1,0 +1,52 @@
+Imports braroTo.HelperClasses
+
+' WinForms under Mono wants one thread at a time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+Public Class HelperClassesTests
+
+    Private Shared Function NewFolder() As String
+        Dim Dir As String = IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName())
+        IO.Directory.CreateDirectory(Dir)
+        Return Dir
+    End Function
+
+    <Fact>
+    Public Sub Resource_ReadsKeysByGroupAndReportsMissingOnes()
+        Dim Dir As String = NewFolder()
+        IO.File.WriteAllText(IO.Path.Combine(Dir, "English.txt"), "[ONE]" & vbCrLf & "1 = First" & vbCrLf & "2 = Second _line" & vbCrLf & "[TWO]" & vbCrLf & "1 = Other" & vbCrLf, New Text.UTF8Encoding(True))
+        Dim Res As New Resource()
+        Res.ExtensionFile = ".txt"
+        Res.DirPath = Dir
+        Assert.Equal(1, Res.Search())
+        Assert.Equal("English", Res.SelectedNameLanguage)
+        Assert.Equal("Other", Res.GetString("1", "TWO"))
+        Assert.Equal("First", Res.GetString("1", "ONE"))
+        ' Without a group, the last one asked for is searched again.
+        Assert.Equal("Second" & Environment.NewLine & "line", Res.GetString("2"))
+        Assert.Equal("<Not found>", Res.GetString("9", "TWO"))
+        Res.Close()
+    End Sub
+
+    <Fact>
+    Public Sub XMLResource_ValuesSurviveSaveAndReload()
+        Dim Dir As String = NewFolder()
+        Dim XMLres As New XMLResource(Dir)
+        XMLres.Search()
+        XMLres.Create("Config", "Root", "Settings", False)
+        XMLres.ActiveResourceName = "Config"
+        XMLres.MainNode.SetValue("Global", "Count", 42)
+        XMLres.MainNode.SetValue("Global", "Flag", True)
+        XMLres.MainNode.SetValue("Global", "Name", "some text")
+        XMLres.Save()
+
+        Dim Again As New XMLResource(Dir)
+        Again.Search()
+        Again.ActiveResourceName = "Config"
+        Assert.Equal(42, Again.MainNode.GetValue("Global", "Count", 0))
+        Assert.Equal(True, Again.MainNode.GetValue("Global", "Flag", False))
+        Assert.Equal("some text", Again.MainNode.GetValue("Global", "Name", ""))
+        Assert.Equal("none", Again.MainNode.GetValue("Global", "Missing", "none"))
+    End Sub
+
+End Class
