@@ -1,4 +1,5 @@
 Imports braroTo.HelperClasses
+Imports System.Linq
 
 ' WinForms under Mono wants one thread at a time.
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
