@@ -18,6 +18,11 @@ Friend Module Mouse
         Send(Target, &H202, X, Y, 0)
     End Sub
 
+    Friend Sub Key(ByVal Target As Control, ByVal Code As Keys)
+        Send(Target, &H100, 0, 0, CInt(Code))
+        Send(Target, &H101, 0, 0, CInt(Code))
+    End Sub
+
     Friend Sub Click(ByVal Target As Control, Optional ByVal X As Integer = 2, Optional ByVal Y As Integer = 2)
         Down(Target, X, Y)
         Up(Target, X, Y)

@@ -18,7 +18,7 @@ Namespace Windows.Forms
         ''' Forwards a change notification as BorderColorChenged, passing the current colour from
         ''' GetBorderColor.
         ''' </summary>
-        Private Sub Button_ChangeBorderColor(ByVal sender As Object, ByVal e As System.EventArgs)
+        Private Sub Button_ChangeBorderColor(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.ChangeBorderColor
             RaiseEvent BorderColorChenged(Me, GetBorderColor)
         End Sub
         ''' <summary>
@@ -78,7 +78,21 @@ Namespace Windows.Forms
 
 #End Region
 
-        Private Sub Button_Resize(ByVal sender As Object, ByVal e As System.EventArgs)
+        ''' <summary>
+        ''' Sets the values that the DefaultValue attributes name.
+        ''' </summary>
+        Public Sub New()
+            MyBase.New()
+            InitializeComponent()
+            _ColorOffMode = Color.Red
+            _ColorOnMode = Color.Lime
+            _ImageRectangle = New Rectangle(0, 0, 16, 16)
+            _BackColor = SystemColors.Control
+            _ForeColor = Color.Black
+            TextAlign = ContentAlignment.MiddleCenter
+        End Sub
+
+        Private Sub Button_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize
             Invalidate()
         End Sub
 
@@ -122,7 +136,7 @@ Namespace Windows.Forms
                 Invalidate()
             End Set
         End Property
-        Private Sub Button_Leave(ByVal sender As Object, ByVal e As System.EventArgs)
+        Private Sub Button_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Leave
             _TypeEvent = 0
         End Sub
         <DefaultValue(GetType(System.Drawing.Image), "Nothing")> Public Overloads Property Image() As System.Drawing.Image
@@ -166,7 +180,7 @@ Namespace Windows.Forms
             End Set
         End Property
 
-        Private Sub Button_FontChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+        Private Sub Button_FontChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.FontChanged
             Invalidate()
         End Sub
 
@@ -229,7 +243,7 @@ Namespace Windows.Forms
             End Set
         End Property
 
-        Private Sub Button_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        Private Sub Button_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
             ' Builds the format from the initial alignment, because the TextAlign setter may never
             ' run for a default value.
             _SetColorBorder = True : _Format = Helper.AnaliseContentAligment(_TextAlign)
@@ -284,32 +298,77 @@ Namespace Windows.Forms
             If e.Button = System.Windows.Forms.MouseButtons.Left Then DownEvent()
             MyBase.OnMouseDown(e)
         End Sub
-        Protected Overridable Overloads Sub OnMouseUp(ByVal e As System.Windows.Forms.MouseEventArgs)
+        Protected Overrides Sub OnMouseUp(ByVal e As System.Windows.Forms.MouseEventArgs)
             If _Frize Then Exit Sub
             ' Release of any mouse button runs UpEvent, not only the left one.
             UpEvent()
             MyBase.OnMouseUp(e)
         End Sub
-        Protected Overridable Overloads Sub OnKeyDown(ByVal e As System.Windows.Forms.KeyEventArgs)
+        Protected Overrides Sub OnKeyDown(ByVal e As System.Windows.Forms.KeyEventArgs)
             If _Frize Then Exit Sub
             ' Space behaves like a left mouse press.
             If e.KeyCode = Keys.Space Then DownEvent()
             MyBase.OnKeyDown(e)
         End Sub
-        Protected Overridable Overloads Sub OnKeyUp(ByVal e As System.Windows.Forms.KeyEventArgs)
+        Protected Overrides Sub OnKeyUp(ByVal e As System.Windows.Forms.KeyEventArgs)
             If _Frize Then Exit Sub
             ' A Space release raises Click through the base, since no mouse click takes place;
             ' both calls depend on the key test.
             If e.KeyCode = Keys.Space Then UpEvent() : MyBase.OnClick(e)
             MyBase.OnKeyUp(e)
         End Sub
-        Protected Overridable Overloads Sub OnClick(ByVal e As System.EventArgs)
+        Protected Overrides Sub OnClick(ByVal e As System.EventArgs)
             If _Frize Then Exit Sub
             MyBase.OnClick(e)
         End Sub
-        Protected Overridable Overloads Sub OnDoubleClick(ByVal e As System.EventArgs)
+        Protected Overrides Sub OnDoubleClick(ByVal e As System.EventArgs)
             If _Frize Then Exit Sub
             MyBase.OnDoubleClick(e)
+        End Sub
+
+        ''' <summary>
+        ''' Paints the background in the button's own BackColor, the On/Off colour as Style says,
+        ''' the picture and the text, then the border.
+        ''' </summary>
+        Protected Overrides Sub OnPaint(ByVal e As System.Windows.Forms.PaintEventArgs)
+            Dim G As Graphics = e.Graphics
+            Dim StateColor As Color = _ColorOffMode
+            If _Checked Then StateColor = _ColorOnMode
+            Dim Back As Color = _BackColor
+            Dim Fore As Color = _ForeColor
+            If _StyleConstants = DrawStyleEnum.BackColor Then Back = StateColor
+            If _StyleConstants = DrawStyleEnum.TextColor Then Fore = StateColor
+            Using BackBrush As New SolidBrush(Back)
+                G.FillRectangle(BackBrush, ClientRectangle)
+            End Using
+            Dim Indicator As New Rectangle(4, Height \ 2 - 4, 8, 8)
+            Using StateBrush As New SolidBrush(StateColor)
+                Select Case _StyleConstants
+                    Case DrawStyleEnum.Rectangle
+                        G.FillRectangle(StateBrush, Indicator)
+                        G.DrawRectangle(Pens.Black, Indicator)
+                    Case DrawStyleEnum.Circle
+                        G.FillEllipse(StateBrush, Indicator)
+                        G.DrawEllipse(Pens.Black, Indicator)
+                    Case DrawStyleEnum.Custom
+                        With _Custom
+                            ._ColorOnMode = _ColorOnMode
+                            ._ColorOffMode = _ColorOffMode
+                            ._Checked = _Checked
+                            ._TypeEvent = _TypeEvent
+                            ._GetEventName = _SaveCustomStyle
+                            ._Graphics = G
+                            ._Rectangle = ClientRectangle
+                        End With
+                        RaiseEvent CustomStyle(Me, _Custom)
+                End Select
+            End Using
+            If Not _Picture Is Nothing Then G.DrawImage(_Picture, _ImageRectangle)
+            If _GraphicsMode Then G.TextRenderingHint = Drawing.Text.TextRenderingHint.AntiAlias
+            Using TextBrush As New SolidBrush(Fore)
+                G.DrawString(Text, Font, TextBrush, New RectangleF(_TextOffset.X, _TextOffset.Y, Width, Height), _Format)
+            End Using
+            BaseControl_DrawBorder(Nothing, G)
         End Sub
 
         ''' <summary>

@@ -34,6 +34,7 @@ Namespace Windows.Forms
         _TopUp = -1
         _TopDown = -4
         _ButtonsBackColor = SystemColors.Control
+        _Max = 10
     End Sub
 
     Private Sub NumericUpDown_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize

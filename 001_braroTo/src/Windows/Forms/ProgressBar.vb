@@ -35,8 +35,8 @@ Namespace Windows.Forms
          _ProgressDigitAlignment = Drawing.ContentAlignment.MiddleCenter
          _ProgressDigitColor = Drawing.Color.White
          _RefreshTextInterval = 1
-         _Max = 100
          _RefreshInterval = 10
+         Maximum = 100
          _ShowProgressDigit = True
          _CustomDrawStyle = DrawStyleEnum.Normal
       End Sub

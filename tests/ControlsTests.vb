@@ -1,0 +1,75 @@
+Imports braroTo.Windows.Forms
+
+Public Class ControlsTests
+
+    Private Shared Function Host(ByVal Item As Control) As Control
+        Dim Form As New Form
+        Form.Controls.Add(Item)
+        Form.Show()
+        Return Item
+    End Function
+
+    <Fact>
+    Public Sub Button_ClicksByMouseAndSpace_TriggerTogglesAndFrizeBlocks()
+        Dim Button As braroTo.Windows.Forms.Button = CType(Host(New braroTo.Windows.Forms.Button), braroTo.Windows.Forms.Button)
+        Dim Clicks As Integer
+        AddHandler Button.Click, Sub() Clicks += 1
+        Mouse.Click(Button)
+        Assert.Equal(1, Clicks)
+        Assert.False(Button.Checked)
+        Mouse.Key(Button, Keys.Space)
+        Assert.Equal(2, Clicks)
+
+        Button.Trigger = True
+        Mouse.Click(Button)
+        Assert.True(Button.Checked)
+        Mouse.Click(Button)
+        Assert.False(Button.Checked)
+
+        Button.Frize = True
+        Mouse.Click(Button)
+        Mouse.Key(Button, Keys.Space)
+        Assert.Equal(4, Clicks)
+        Assert.False(Button.Checked)
+        Button.FindForm().Close()
+    End Sub
+
+    <Fact>
+    Public Sub NumericUpDown_StepsWithinMinMaxClampsTypedValuesAndLocks()
+        Dim Box As NumericUpDown = CType(Host(New NumericUpDown), NumericUpDown)
+        For i As Integer = 1 To 12
+            Mouse.Click(Box.Button1)
+        Next
+        Assert.Equal("10", Box.Value)
+        Mouse.Click(Box.Button2)
+        Assert.Equal("09", Box.Value)
+        Box.TextBox1.Text = "25"
+        Mouse.Key(Box.TextBox1, Keys.Return)
+        Assert.Equal("10", Box.Value)
+
+        Box.Value = "99"
+        Assert.True(Box.TextBloced)
+        Mouse.Click(Box.Button2)
+        Assert.Equal("99", Box.Value)
+        Box.Value = "4"
+        Assert.Equal("04", Box.Value)
+        Box.FindForm().Close()
+    End Sub
+
+    <Fact>
+    Public Sub ProgressBar_DrawsItsShareOfMaximumEveryRefreshInterval()
+        Dim Bar As New ProgressBar
+        Bar.DrawMode = ProgressBar.DrawStyleEnum.OwnerDraw
+        Bar.RefreshInterval = 3
+        Dim Offsets As New List(Of Double)
+        AddHandler Bar.CustomDrawStyle, Sub(s, e) Offsets.Add(e.Offset)
+        For v As Integer = 1 To 7
+            Bar.Value = v * 10
+        Next
+        ' Drawn at the fourth and the seventh value: 40 and 70 of 100 on 199 pixels.
+        Assert.Equal(2, Offsets.Count)
+        Assert.Equal(40 * 199 / 100.0 - 2, Offsets(0), 6)
+        Assert.Equal(70 * 199 / 100.0 - 2, Offsets(1), 6)
+    End Sub
+
+End Class
