@@ -4,8 +4,8 @@ Imports braroTo.Windows.Forms
 
 Public Class AboutTests
 
-    Private Shared Function OpenPopups() As List(Of Form)
-        Return Application.OpenForms.Cast(Of Form)().Where(Function(f) TypeOf f Is AboutPopup).ToList()
+    Private Shared Function OpenPopups() As List(Of System.Windows.Forms.Form)
+        Return Application.OpenForms.Cast(Of System.Windows.Forms.Form)().Where(Function(f) TypeOf f Is AboutPopup).ToList()
     End Function
 
     Private Shared Function NewAbout(ByVal Licence As String) As About
@@ -44,7 +44,7 @@ Public Class AboutTests
         End Try
     End Sub
 
-    Private Shared Function Shot(ByVal Target As Form) As Bitmap
+    Private Shared Function Shot(ByVal Target As System.Windows.Forms.Form) As Bitmap
         Dim B As New Bitmap(Target.Width, Target.Height)
         Target.DrawToBitmap(B, New Rectangle(0, 0, B.Width, B.Height))
         Return B
@@ -61,7 +61,7 @@ Public Class AboutTests
 
     <Fact>
     Public Sub ImageButton_RaisesClickAndMouseUpThenReturnsToNormal()
-        Dim Host As New Form
+        Dim Host As New System.Windows.Forms.Form
         Dim Button As New ImageButton
         Host.Controls.Add(Button)
         Host.Show()
@@ -78,7 +78,7 @@ Public Class AboutTests
     End Sub
 
     Private Shared Function NewScrollBar() As VScrollBar
-        Dim Host As New Form
+        Dim Host As New System.Windows.Forms.Form
         Dim Bar As New VScrollBar
         Bar.Height = 186
         Host.Controls.Add(Bar)

@@ -9,6 +9,13 @@ Public Class ExampleForm
     Private TriggerButton As New braroTo.Windows.Forms.Button
     Private Numeric As New braroTo.Windows.Forms.NumericUpDown
     Private Progress As New braroTo.Windows.Forms.ProgressBar
+    Private Check As New braroTo.Windows.Forms.CheckBox
+    Private Group As New braroTo.Windows.Forms.GroupBoxCheckable
+    Private Info As New braroTo.Windows.Forms.InformationField
+    Private Combo As New braroTo.Windows.Forms.ComboBoxEx
+    Private Wait As New braroTo.Windows.Forms.WaitProgress
+    Private TextLight As New braroTo.Windows.Forms.TextBoxLight
+    Private WithEvents FormButton As New Button
 
     Public Sub New()
         Text = "braroTo example"
@@ -26,6 +33,26 @@ Public Class ExampleForm
         Progress.SetBounds(300, 45, 200, 20)
         Progress.RefreshInterval = 3
         Controls.AddRange(New Control() {PlainButton, TriggerButton, Numeric, Progress})
+
+        Check.Text = "Check box"
+        Check.SetBounds(10, 80, 110, 20)
+        Group.Text = "Checkable group"
+        Group.SetBounds(10, 105, 200, 70)
+        Info.TitleText = "Information"
+        Info.Text = "A field with a title"
+        Info.SetBounds(220, 80, 140, 58)
+        Combo.SetBounds(370, 80, 130, 21)
+        Combo.Items.Add("Red", Color.Red)
+        Combo.Items.Add("Green", Color.Green)
+        Combo.Items.Add("Picture", New Bitmap(25, 10))
+        Combo.SelectedIndex = 0
+        Wait.SetBounds(370, 110, 70, 18)
+        Wait.Start()
+        TextLight.Text = "Light text box"
+        TextLight.SetBounds(220, 145, 140, 20)
+        FormButton.Text = "Borderless form"
+        FormButton.SetBounds(370, 140, 130, 25)
+        Controls.AddRange(New Control() {Check, Group, Info, Combo, Wait, TextLight, FormButton})
     End Sub
 
     Private Sub AboutButton_Click(ByVal sender As Object, ByVal e As EventArgs) Handles AboutButton.Click
@@ -39,6 +66,15 @@ Public Class ExampleForm
     Private Sub PlainButton_Click(ByVal sender As Object, ByVal e As EventArgs) Handles PlainButton.Click
         Progress.Value = (Progress.Value + 10) Mod (Progress.Maximum + 10)
         Progress.Refresh()
+    End Sub
+
+    Private Sub FormButton_Click(ByVal sender As Object, ByVal e As EventArgs) Handles FormButton.Click
+        Dim Borderless As New braroTo.Windows.Forms.Form
+        Borderless.FormBorderStyle = FormBorderStyle.None
+        Borderless.BackColor = Color.LightSteelBlue
+        Borderless.Controls.Add(New Label With {.Text = "Drag to move, drag an edge to resize, double-click to close.", .AutoSize = True, .Enabled = False})
+        AddHandler Borderless.DoubleClick, Sub() Borderless.Close()
+        Borderless.Show()
     End Sub
 
     <STAThread>

@@ -55,9 +55,11 @@ Namespace Windows.Forms
                 Return _CheckTrigger
             End Get
             Set(ByVal Value As Boolean)
+                Dim Changed As Boolean = Value <> _CheckTrigger
                 _Checked = Value
                 _CheckTrigger = Value
                 Invalidate()
+                If Changed Then RaiseEvent CheckedChanged(Me, EventArgs.Empty)
             End Set
         End Property
 

@@ -26,6 +26,59 @@ Namespace Windows.Forms
         Private tempRectF As RectangleF
         Private SaveCursorIndex As Integer
 
+        ''' <summary>
+        ''' A drop-down list of owner-drawn items of one height, with the values the DefaultValue
+        ''' attributes name.
+        ''' </summary>
+        Public Sub New()
+            MyBase.New()
+            Collection = New ComboBoxExCollection(Me)
+            DrawMode = System.Windows.Forms.DrawMode.OwnerDrawFixed
+            DropDownStyle = ComboBoxStyle.DropDownList
+            _PlaceRectangle = New Rectangle(5, 2, 25, 10)
+            BorderColor = Color.Black
+            _CursorColor = Color.FromArgb(235, 235, 235)
+            _FocusableBorderColor = Color.White
+            _FocusableTextColor = Color.White
+            SF = New StringFormat
+            SF.LineAlignment = StringAlignment.Center
+        End Sub
+
+        ''' <summary>
+        ''' Draws an item: its background (CursorColor under the selection), the colour swatch or
+        ''' picture in PlaceRectangle and the text beside it; the closed box with the focus takes
+        ''' the highlight and the focus colours.
+        ''' </summary>
+        Protected Overrides Sub OnDrawItem(ByVal e As DrawItemEventArgs)
+            If e.Index < 0 OrElse e.Index >= Items.Count Then Exit Sub
+            Dim Item As ComboBoxExItem = Items(e.Index)
+            Dim Focused As Boolean = (e.State And DrawItemState.Focus) = DrawItemState.Focus AndAlso (e.State And DrawItemState.ComboBoxEdit) = DrawItemState.ComboBoxEdit
+            If Focused Then
+                tempSb = New SolidBrush(SystemColors.Highlight)
+            ElseIf (e.State And DrawItemState.Selected) = DrawItemState.Selected Then
+                tempSb = New SolidBrush(_CursorColor)
+            Else
+                tempSb = New SolidBrush(BackColor)
+            End If
+            e.Graphics.FillRectangle(tempSb, e.Bounds)
+            Dim Place As New Rectangle(e.Bounds.X + _PlaceRectangle.X, e.Bounds.Y + _PlaceRectangle.Y, _PlaceRectangle.Width, _PlaceRectangle.Height)
+            If TypeOf Item._Value Is Color Then
+                tempSb = New SolidBrush(CType(Item._Value, Color))
+                e.Graphics.FillRectangle(tempSb, Place)
+            ElseIf TypeOf Item._Value Is Image Then
+                e.Graphics.DrawImage(CType(Item._Value, Image), Place)
+            End If
+            If Focused Then
+                e.Graphics.DrawRectangle(New Pen(_FocusableBorderColor), Place)
+                SBText = New SolidBrush(_FocusableTextColor)
+            Else
+                e.Graphics.DrawRectangle(BorderPen, Place)
+                SBText = New SolidBrush(ForeColor)
+            End If
+            tempRectF = New RectangleF(Place.Right + 5, e.Bounds.Y, e.Bounds.Right - Place.Right - 5, e.Bounds.Height)
+            e.Graphics.DrawString(Item._Text, Font, SBText, tempRectF, SF)
+        End Sub
+
         <DefaultValue(GetType(Rectangle), "5,2,25,10")> _
         Property PlaceRectangle() As Rectangle
             Get
@@ -109,7 +162,7 @@ Namespace Windows.Forms
         End Property
         <Browsable(False)> Property SelectedImage() As Image
             Get
-                If SelectedItem._Value.GetType.Name = "Image" Then _
+                If TypeOf SelectedItem._Value Is Image Then _
                 Return CType(SelectedItem._Value, Image) Else Return Nothing
             End Get
             Set(ByVal Value As Image)

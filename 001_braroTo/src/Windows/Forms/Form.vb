@@ -43,6 +43,40 @@ Namespace Windows.Forms
         ''' </summary>
         Private _RelocatableRectanglesSensors() As Rectangle = {New Rectangle(0, 0, Me.Width - 1, Me.Height - 1)}
 
+        ''' <summary>
+        ''' On a borderless form a left press keeps the press point and the form's bounds and
+        ''' starts a resize on an edge, or a move from a sensor rectangle (anywhere when none is
+        ''' set); the pending frame is drawn once.
+        ''' </summary>
+        Private Sub Form1_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+            If Me.FormBorderStyle <> System.Windows.Forms.FormBorderStyle.None OrElse e.Button <> System.Windows.Forms.MouseButtons.Left Then Exit Sub
+            SaveCursorOnMove = e.Location
+            tempInt = Me.Left
+            tempInt2 = Me.Top
+            tempInt3 = Me.Width
+            tempInt4 = Me.Height
+            If CursorIndex > 0 Then
+                If Not _AllowResizeWindow Then Exit Sub
+                FormMove = 2
+            Else
+                If Not _AllowMoveWindow Then Exit Sub
+                If RRSChanges = 1 AndAlso Not Array.Exists(_RelocatableRectanglesSensors, Function(r) r.Contains(e.Location)) Then Exit Sub
+                FormMove = 1
+            End If
+            Me.DrawMovedBorder()
+        End Sub
+
+        ''' <summary>
+        ''' The dashed reversible frame at the pending Left, Top, Width and Height.
+        ''' </summary>
+        Private Sub DrawMovedBorder()
+            ControlPaint.DrawReversibleFrame(New Rectangle(tempInt - 1, tempInt2 - 1, tempInt3 + 3, tempInt4 + 3), Color.Black, FrameStyle.Dashed)
+        End Sub
+
+        Private Sub Form_Resize(ByVal sender As Object, ByVal e As EventArgs)
+            Me.Invalidate()
+        End Sub
+
         Private Sub Form1_MouseUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseUp
             If Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.None Then
                 ' A tempInt2 of -1 means there is nothing to apply. It is reset to 0 at the end of

@@ -145,6 +145,18 @@ Namespace Windows.Forms
     End Set
   End Property
 #End Region
+  ''' <summary>
+  ''' The engraved frame: the engrave colour one pixel down and right, the border colour over it,
+  ''' its top line at half the caption check box's height.
+  ''' </summary>
+  Private Sub CheckableGroupBox_Paint(ByVal sender As Object, ByVal e As PaintEventArgs)
+    tempInt = CheckBox.Height \ 2
+    tempRect = New Rectangle(0, tempInt, Width - 2, Height - tempInt - 2)
+    tempRect.Offset(1, 1)
+    e.Graphics.DrawRectangle(BorderEngravePen, tempRect)
+    tempRect.Offset(-1, -1)
+    e.Graphics.DrawRectangle(BorderPen, tempRect)
+  End Sub
   Private Sub CheckBox_ChekedChanged(ByVal sender As Object, ByVal e As EventArgs)
     RaiseEvent CheckedChanged(Me, e)
   End Sub

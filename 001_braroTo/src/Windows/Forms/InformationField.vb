@@ -29,6 +29,25 @@ Namespace Windows.Forms
             OwnerDraw
         End Enum
 
+        ''' <summary>
+        ''' Sets the values that the DefaultValue attributes name.
+        ''' </summary>
+        Public Sub New()
+            MyBase.New()
+            InitializeComponent()
+            _StrTitleFormat = New StringFormat
+            _StrLabelFormat = New StringFormat
+            _ODS = New InformationFieldOwnerDrawStyle
+            _TitleText = ""
+            _TitleBackColor = Color.PeachPuff
+            _TitleHeight = 20
+            TitleTextAlignment = ContentAlignment.MiddleCenter
+            LabelTextAlignment = ContentAlignment.MiddleCenter
+            _TitleForeColor = Color.Blue
+            _TitleFont = New Font("Arial", 8)
+            _PrivateFontHeight = 8
+        End Sub
+
 #Region " Properties "
         ''' <summary>
         ''' These attributes show Text in the property grid and serialize it in designer code.
@@ -192,7 +211,7 @@ Namespace Windows.Forms
 #End Region
 
 #Region " Events "
-        Private Sub InformationField_Load(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        Private Sub InformationField_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
             ' AllPaintingInWmPaint only takes effect together with UserPaint. With
             ' OptimizedDoubleBuffer, the background erase is skipped and drawing is buffered to
             ' avoid flicker.
@@ -201,7 +220,7 @@ Namespace Windows.Forms
             Me.SetStyle(ControlStyles.OptimizedDoubleBuffer, True)
         End Sub
 
-        Private Sub InformationField_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs)
+        Private Sub InformationField_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Me.Paint
             Dim _LabelBrush As Brush = New SolidBrush(ForeColor)
             Dim _TitleRect, _LabelrectText As RectangleF
             Dim _LabelFont As Font
@@ -253,7 +272,7 @@ Namespace Windows.Forms
             End If
             If Not NotToDraw Then e.Graphics.DrawString(Text, _LabelFont, _LabelBrush, _LabelrectText, _StrLabelFormat)
         End Sub
-        Private Sub InformationField_Resize(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        Private Sub InformationField_Resize(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Resize
             ' The title bar and label rectangles depend on Width and Height, so the whole control
             ' is redrawn.
             Refresh()

@@ -70,7 +70,11 @@ Public Class TextBoxLight
         End Get
         Set(ByVal Value As HorizontalAlignment)
             _TextAlign = Value
-            SF.Alignment = Value
+            Select Case Value
+                Case HorizontalAlignment.Left : SF.Alignment = StringAlignment.Near
+                Case HorizontalAlignment.Center : SF.Alignment = StringAlignment.Center
+                Case HorizontalAlignment.Right : SF.Alignment = StringAlignment.Far
+            End Select
             Me.Invalidate()
         End Set
     End Property
@@ -235,6 +239,11 @@ Public Class TextBoxLight
         DrawCursor(tempG)
     End Sub
 
+    Private Sub TextBox_HandleDestroyed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.HandleDestroyed
+        ' The caret stops blinking with the window that closes, which raises no Leave.
+        If Not CursorTimer Is Nothing Then CursorTimer.Enabled = False
+    End Sub
+
     Private Sub CursorTimer_Tick(ByVal sender As Object, ByVal e As System.EventArgs)
         cBlinkingCursor = Not cBlinkingCursor
         ' Draws only the caret on a new Graphics instead of invalidating the whole control.
@@ -360,6 +369,68 @@ Public Class TextBoxLight
 #End Region
 
 #Region " Text and Fonts Change Events "
+
+    ''' <summary>
+    ''' Measures the box of each character in the text area, spaces too, with one more slot after
+    ''' the last character for the caret.
+    ''' </summary>
+    Private Sub SetTextRegions()
+        If tempG Is Nothing Then tempG = Me.CreateGraphics
+        SF.FormatFlags = SF.FormatFlags Or StringFormatFlags.MeasureTrailingSpaces Or StringFormatFlags.NoWrap
+        SF.LineAlignment = StringAlignment.Center
+        tempRectF = New RectangleF(3, 0, Me.Width - 6, Me.Height)
+        Dim Count As Integer = Len(MyBase.Text)
+        ReDim TextRegions(Count)
+        ' At most 32 character ranges can be measured in one call.
+        For First As Integer = 0 To Count - 1 Step 32
+            Dim Ranges(Math.Min(32, Count - First) - 1) As CharacterRange
+            For i As Integer = 0 To Ranges.Length - 1
+                Ranges(i) = New CharacterRange(First + i, 1)
+            Next
+            SF.SetMeasurableCharacterRanges(Ranges)
+            tempG.MeasureCharacterRanges(MyBase.Text, Me.Font, tempRectF, SF).CopyTo(TextRegions, First)
+        Next
+        Dim X As Single
+        If Count > 0 Then
+            X = TextRegions(Count - 1).GetBounds(tempG).Right
+        ElseIf SF.Alignment = StringAlignment.Near Then
+            X = tempRectF.Left
+        ElseIf SF.Alignment = StringAlignment.Center Then
+            X = tempRectF.Left + tempRectF.Width / 2
+        Else
+            X = tempRectF.Right - 1
+        End If
+        TextRegions(Count) = New Region(New RectangleF(X, (Me.Height - Me.Font.Height) / 2.0F, 1, Me.Font.Height))
+    End Sub
+
+    ''' <summary>
+    ''' Draws the background, the border as BorderStyleEnum says, the text and, with the focus,
+    ''' the caret.
+    ''' </summary>
+    Private Sub TextBox_Paint(ByVal sender As Object, ByVal e As PaintEventArgs)
+        SetTextRegions()
+        SetCursorPosition()
+        e.Graphics.Clear(Me.BackColor)
+        Select Case _BorderStyleEnum
+            Case BorderStyleEnumStandartEnum.FixedSingle
+                e.Graphics.DrawRectangle(Pens.Black, 0, 0, Me.Width - 1, Me.Height - 1)
+            Case BorderStyleEnumStandartEnum.Fixed3D
+                ControlPaint.DrawBorder3D(e.Graphics, Me.ClientRectangle, Border3DStyle.Sunken)
+        End Select
+        tempSolidBrush = New SolidBrush(Me.ForeColor)
+        e.Graphics.DrawString(MyBase.Text, Me.Font, tempSolidBrush, tempRectF, SF)
+        DrawCursor(e.Graphics)
+    End Sub
+
+    ''' <summary>
+    ''' Draws the caret line at CursorPos, or rubs it out in the back colour when the control has
+    ''' no focus or the blink is in its off phase.
+    ''' </summary>
+    Private Sub DrawCursor(ByVal G As Graphics)
+        If G Is Nothing Then Exit Sub
+        If IsFocused AndAlso Not cBlinkingCursor Then tempPen = CursorPen Else tempPen = BackGroundPen
+        G.DrawLine(tempPen, CursorPos, 3, CursorPos, Me.Height - 4)
+    End Sub
 
     Private Sub SetCursorPosition()
         CursorPos = TextRegions(CursorCharIndex).GetBounds(tempG).Left

@@ -13,6 +13,35 @@ Namespace Windows.Forms
         Private tempRect As System.Drawing.Rectangle
 
 
+        ''' <summary>
+        ''' Sets the values that the DefaultValue attributes name.
+        ''' </summary>
+        Public Sub New()
+            InitializeComponent()
+            _Step = 10
+            _DotSize = New System.Drawing.Size(5, 5)
+            _EmptyDotColor = System.Drawing.Color.White
+            _ActiveDotColor = System.Drawing.Color.Blue
+            SetStyle(ControlStyles.AllPaintingInWmPaint Or ControlStyles.OptimizedDoubleBuffer Or ControlStyles.UserPaint, True)
+        End Sub
+
+        ''' <summary>
+        ''' A row of dots every Step pixels; while it runs, the one at NextIndex is lit.
+        ''' </summary>
+        Protected Overrides Sub OnPaint(ByVal e As System.Windows.Forms.PaintEventArgs)
+            MyBase.OnPaint(e)
+            tempInt = (Me.Height - _DotSize.Height) \ 2
+            For i As Integer = 0 To (Me.Width - _DotSize.Width) \ _Step
+                If Timer1.Enabled AndAlso i = NextIndex Then
+                    tempSB = New System.Drawing.SolidBrush(_ActiveDotColor)
+                Else
+                    tempSB = New System.Drawing.SolidBrush(_EmptyDotColor)
+                End If
+                tempRect = New System.Drawing.Rectangle(i * _Step, tempInt, _DotSize.Width, _DotSize.Height)
+                e.Graphics.FillEllipse(tempSB, tempRect)
+            Next
+        End Sub
+
         Private Sub Timer1_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Timer1.Tick
             NextIndex += 1
             ' The index wraps to 0 after the last dot position that fits in the width. With Width
@@ -63,7 +92,7 @@ Namespace Windows.Forms
             End Set
         End Property
 
-        Private Sub WaitProgress_Resize(ByVal sender As Object, ByVal e As System.EventArgs)
+        Private Sub WaitProgress_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize
             Me.Invalidate()
         End Sub
 
