@@ -16,6 +16,9 @@ Public Class ExampleForm
     Private Wait As New braroTo.Windows.Forms.WaitProgress
     Private TextLight As New braroTo.Windows.Forms.TextBoxLight
     Private WithEvents FormButton As New Button
+    Private WithEvents MenuLabel As New Label
+    Private Menu As New braroTo.sydarioContextMenu.ContextMenu
+    Private Tip As braroTo.Windows.Forms.ToolTip
 
     Public Sub New()
         Text = "braroTo example"
@@ -53,6 +56,21 @@ Public Class ExampleForm
         FormButton.Text = "Borderless form"
         FormButton.SetBounds(370, 140, 130, 25)
         Controls.AddRange(New Control() {Check, Group, Info, Combo, Wait, TextLight, FormButton})
+
+        MenuLabel.Text = "Right-click here for the menu; rest the mouse here for a tip."
+        MenuLabel.BorderStyle = BorderStyle.FixedSingle
+        MenuLabel.SetBounds(10, 185, 490, 40)
+        Controls.Add(MenuLabel)
+        Menu.MenuItems.Items.Add("Say hello", Sub() MenuLabel.Text = "Hello from the menu.")
+        Menu.MenuItems.Items.Add("-")
+        Menu.MenuItems.Items.Add("Checkable", False)
+        Dim More As New braroTo.sydarioContextMenu.MenuItem("More")
+        More.ParentMenu = New braroTo.sydarioContextMenu.ContextMenu
+        More.ParentMenu.MenuItems.Items.Add("From the submenu", Sub() MenuLabel.Text = "Hello from the submenu.")
+        Menu.MenuItems.Items.Add(More)
+        Tip = New braroTo.Windows.Forms.ToolTip(MenuLabel)
+        Tip.Text = "A braroTo tooltip"
+        Tip.DelayShowToolTip = 5
     End Sub
 
     Private Sub AboutButton_Click(ByVal sender As Object, ByVal e As EventArgs) Handles AboutButton.Click
@@ -75,6 +93,18 @@ Public Class ExampleForm
         Borderless.Controls.Add(New Label With {.Text = "Drag to move, drag an edge to resize, double-click to close.", .AutoSize = True, .Enabled = False})
         AddHandler Borderless.DoubleClick, Sub() Borderless.Close()
         Borderless.Show()
+    End Sub
+
+    Private Sub MenuLabel_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs) Handles MenuLabel.MouseUp
+        If e.Button = MouseButtons.Right Then Menu.Show(MenuLabel, MousePosition)
+    End Sub
+
+    Private Sub MenuLabel_MouseEnter(ByVal sender As Object, ByVal e As EventArgs) Handles MenuLabel.MouseEnter
+        Tip.Show(MousePosition.X + 12, MousePosition.Y + 16)
+    End Sub
+
+    Private Sub MenuLabel_MouseLeave(ByVal sender As Object, ByVal e As EventArgs) Handles MenuLabel.MouseLeave
+        Tip.Close()
     End Sub
 
     <STAThread>

@@ -86,7 +86,8 @@ Partial Public NotInheritable Class Helper
 
         ' Passing -1 for both sizes asks Windows to trim the working set. Pages are not freed and
         ' fault back in when touched.
-        braroTo.Win32.Declarations.SetProcessWorkingSetSize(Diagnostics.Process.GetCurrentProcess.Handle, -1, -1)
+        ' kernel32 is there on Windows alone.
+        If Environment.OSVersion.Platform = PlatformID.Win32NT Then braroTo.Win32.Declarations.SetProcessWorkingSetSize(Diagnostics.Process.GetCurrentProcess.Handle, -1, -1)
     End Sub
 
     Public Shared Function INetState() As INetStateEnum

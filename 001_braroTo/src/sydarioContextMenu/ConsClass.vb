@@ -816,6 +816,9 @@ Namespace sydarioContextMenu
       refCM = CM
       ShowHideTimer = New Timer
       AddHandler ShowHideTimer.Tick, AddressOf Me.ShowHideTimer_Elapsed
+      ScanTimer = New Timer
+      ScanTimer.Interval = 50
+      AddHandler ScanTimer.Tick, AddressOf Me.ScanTimer_Elapsed
       AddHandler RefreshCursorPosition, AddressOf Me.RefreshCursorPosition_Event
     End Sub
 #End Region
@@ -845,12 +848,11 @@ Namespace sydarioContextMenu
         '  Assigne a Win32 style Caption for debug.
         cp.Caption = "sydarioContextMenu(PopupWindow)"
         ' ### NOTE ###  WS_POPUP (Window style) 
-        cp.Style = &H80000000
+        cp.Style = &H80000000 Or (cp.Style And &H10000000)
         ' ### NOTE ###  (WS_EX_TOPMOST (Extendend style) - WS_EX_TOOLWINDOW (Extended style))
         '  Note that WS_CHILD if excluded by the popupstyle. 
         cp.ExStyle = WS_EX_TOPMOST + WS_EX_TOOLWINDOW
-        ' Style was replaced outright rather than Or-ed with the base value, so only WS_POPUP
-        ' remains and no base style survives.
+        ' Of the base style only WS_VISIBLE is kept next to WS_POPUP.
         Return cp
       End Get
     End Property
@@ -1051,13 +1053,6 @@ Namespace sydarioContextMenu
         ' ### NOTE
         '  Verify the mouse button
         If Not e.Button = MouseButtons.Left Then Exit Sub
-        ' ### NOTE
-        '  Change the _Checked Value
-        If _SelectedItem._Checkable Then _SelectedItem._Checked = Not _SelectedItem._Checked
-        ' ### NOTE
-        '  Verify the mouse button
-        If Not e.Button = MouseButtons.Left Then Exit Sub
-        ' _Checked was already toggled above, so the click handler sees the new value.
         If Not _SelectedItem Is Nothing Then
           ' ### NOTE
           '  Verify if no enabled
@@ -1066,6 +1061,8 @@ Namespace sydarioContextMenu
           '  it's not a Document icon
           If _SelectedItem._Enabled AndAlso _SelectedItem._ParentMenu Is Nothing AndAlso Not _SelectedItem._Text = "-" Then
             ShowHideTimer.Enabled = False
+            ' The click handler sees the toggled value.
+            If _SelectedItem._Checkable Then _SelectedItem._Checked = Not _SelectedItem._Checked
             ' ### NOTE
             '  Control if is the subpopup from the MouseDown Item
             If Not braroTo.sydarioContextMenu.ContextMenu.saveParentHandle.Equals(Me.Handle) Then

@@ -265,6 +265,64 @@ Public Class ContextMenu
         _MIs._AllItemsBackColor = Color.White
         _MIs._DefaultBackColor = Color.Transparent
         _OffsetPositionChildrenMenu = 1
+        ' A click that ends in any menu of a tree closes them all.
+        AddHandler ResetFirstShowWindow, AddressOf Close
+    End Sub
+
+    ''' <summary>
+    ''' Opens the menu at Position, in screen coordinates, for Control: raises Popup, lays out the
+    ''' visible items, keeps the menu on the screen and shows it without taking the focus.
+    ''' </summary>
+    Public Sub Show(ByVal Control As Control, ByVal Position As Point)
+        If Not PW Is Nothing Then PW.Dispose()
+        refControl = Control
+        IsChild = TypeOf Control Is PopupWindow
+        RaiseEvent Popup(Me, EventArgs.Empty)
+
+        Dim ItemsHeight, Widest As Integer
+        Using G As Graphics = Graphics.FromImage(New Bitmap(1, 1))
+            For Each Item As MenuItem In _MIs._Items
+                If Not Item._Visible Then Continue For
+                If Item._Text = "-" Then
+                    ItemsHeight += _Separate._Height + _Separate._SpaceHeight * 2
+                Else
+                    If Item._Height < 0 Then ItemsHeight += _MIs._DefaultHeight Else ItemsHeight += Item._Height
+                    Widest = Math.Max(Widest, CInt(Math.Ceiling(G.MeasureString(Item._Text, Item._Font).Width)))
+                End If
+            Next
+        End Using
+        Dim TitleWidth As Integer
+        If _Title._Enabled Then TitleWidth = _Title._Width
+        _TitleRectangle = New Rectangle(_StepOnBorder, _StepOnBorder, TitleWidth, ItemsHeight)
+        _ImagesAndCheckBoxsPlaceRectangle = New Rectangle(_TitleRectangle.Right, _StepOnBorder, _MIaCBP._Width, ItemsHeight)
+        OffsetText = _ImagesAndCheckBoxsPlaceRectangle.Right + 4 + _MIs._TextOffsetX
+        WidthText = Widest + 4
+        ' The text, then room for the submenu arrow.
+        Width = OffsetText + WidthText + 16 + _MIs._AddedWidth + _StepOnBorder
+        If _MIs._FixedWidth > 0 Then Width = _MIs._FixedWidth
+        Height = ItemsHeight + _StepOnBorder * 2
+        _MenuRectangle = New Rectangle(0, 0, Width, Height)
+        _MenuItemsRectangle = New Rectangle(_ImagesAndCheckBoxsPlaceRectangle.Right, _StepOnBorder, Width - _ImagesAndCheckBoxsPlaceRectangle.Right - _StepOnBorder, ItemsHeight)
+
+        Dim Area As Rectangle = Screen.FromPoint(Position).WorkingArea
+        If Position.X + Width > Area.Right Then
+            ' A child without room opens to the left of its parent.
+            If IsChild Then Position.X -= PWWidth + Width Else Position.X = Area.Right - Width
+        End If
+        If Position.Y + Height > Area.Bottom Then Position.Y = Area.Bottom - Height
+        If Position.X < Area.Left Then Position.X = Area.Left
+        If Position.Y < Area.Top Then Position.Y = Area.Top
+
+        If IsChild Then
+            Dim ParentCM As ContextMenu = CType(Control, PopupWindow).refCM
+            RemoveHandler OwnerDraw, AddressOf ParentCM.RaiseBaseEventOwnerDraw
+            AddHandler OwnerDraw, AddressOf ParentCM.RaiseBaseEventOwnerDraw
+        End If
+        PW = New PopupWindow(Me)
+        If Not _Cursor Is Nothing Then PW.Cursor = _Cursor
+        PW.SetBounds(Position.X, Position.Y, Width, Height)
+        _IsShow = True
+        PW.ShowPopup()
     End Sub
 
     Public Property DisableColor() As Color
@@ -438,10 +496,14 @@ Public Class ContextMenu
     ''' </summary>
     Friend Sub OnFocused(ByVal e As MenuItem)
         _SelectedItem = e
+        MenuItem.CM = Me
+        MenuItem.IsFocusedIndex = e._Index
         RaiseEvent FocusableItem(Me, e)
     End Sub
     Friend Sub OnSelect(ByVal e As MenuItem)
         _SelectedItem = e
+        MenuItem.CM = Me
+        MenuItem.IsSelectedIndex = e._Index
         RaiseEvent SelectedItem(Me, e)
     End Sub
     Friend Sub OnOwnerDraw(ByVal e As OwnerDraw)

@@ -29,8 +29,58 @@ Namespace Windows.Forms
 
         Private _CheckScreenBounds As Boolean
 
+        ''' <summary>
+        ''' A tooltip for Control, drawn in its font with the system's tooltip colours.
+        ''' </summary>
+        Public Sub New(ByVal Control As System.Windows.Forms.Control)
+            refControl = Control
+            refTT = Control
+            _Font = Control.Font
+            _ForeColor = SystemColors.InfoText
+            _BackColor = SystemColors.Info
+            _BorderColor = SystemColors.WindowFrame
+            _DrawBorder = True
+            _Text = ""
+            _TextAlignment = ContentAlignment.MiddleLeft
+            SF = New StringFormat
+            _DelayShowToolTip = 1
+            _ScreenBounds = Screen.PrimaryScreen.WorkingArea
+        End Sub
+
+        ''' <summary>
+        ''' Sizes the popup from FixedSize, or from the measured text with OffsetText, AddSize,
+        ''' AddWidth and AddHeight; keeps it inside ScreenBounds when CheckScreenBounds is set;
+        ''' aligns the text as TextAlignment says.
+        ''' </summary>
+        Private Sub CalculatePositionAndSize()
+            If _FixedSize.IsEmpty Then
+                Dim TextSize As Size
+                Using G As Graphics = Graphics.FromImage(New Bitmap(1, 1))
+                    TextSize = Size.Ceiling(G.MeasureString(_Text, _Font))
+                End Using
+                _Width = TextSize.Width + _OffsetText.X + _AddSize.Width + _AddWidth
+                _Height = TextSize.Height + _OffsetText.Y + _AddSize.Height + _AddHeight
+            Else
+                _Width = _FixedSize.Width
+                _Height = _FixedSize.Height
+            End If
+            If _CheckScreenBounds Then
+                If _Position.X + _Width > _ScreenBounds.Right Then _Position.X = _ScreenBounds.Right - _Width
+                If _Position.Y + _Height > _ScreenBounds.Bottom Then _Position.Y = _ScreenBounds.Bottom - _Height
+                If _Position.X < _ScreenBounds.Left Then _Position.X = _ScreenBounds.Left
+                If _Position.Y < _ScreenBounds.Top Then _Position.Y = _ScreenBounds.Top
+            End If
+            _GetPopupWindowRectangle = New Rectangle(_Position.X, _Position.Y, _Width, _Height)
+            HelperClasses.Helper.AnaliseContentAligment(_TextAlignment, SF)
+            ResizeOver()
+        End Sub
+
         Private Sub ResizeOver()
             If PW Is Nothing Then Exit Sub
+            If Environment.OSVersion.Platform <> PlatformID.Win32NT Then
+                PW.SetBounds(_Position.X, _Position.Y, _Width, _Height)
+                Exit Sub
+            End If
             ' Applies the stored position and size to an open popup. With no popup open, setters
             ' only store values and the next show uses them.
             Declarations.SetWindowPos(PW.Handle, IntPtr.Zero, _Position.X, _Position.Y, _Width, _Height, Win32.ShowWindowPosition.swpNoActivate Or Win32.ShowWindowPosition.swpNoOwnerZOrder)
@@ -38,6 +88,10 @@ Namespace Windows.Forms
 
         Public Sub Resize()
             If PW Is Nothing Then Exit Sub
+            If Environment.OSVersion.Platform <> PlatformID.Win32NT Then
+                PW.SetBounds(Control.MousePosition.X - _Width \ 2, Control.MousePosition.Y - _Height, _Width, _Height)
+                Exit Sub
+            End If
             ' Centres the popup horizontally on the cursor with its bottom edge at the cursor. For
             ' a 120 x 30 popup and the mouse at (500, 400), it goes to (440, 370). Unlike
             ' ResizeOver, it does not pass swpNoOwnerZOrder.
@@ -136,13 +190,14 @@ Namespace Windows.Forms
             tt_SaveXPos = Control.MousePosition.X
             tt_SaveYPos = Control.MousePosition.Y
             _Position = Position
-            ' The timer and its handler are created only once. A second Show during the wait
-            ' resets the count and reference position without adding another Tick handler.
+            ' The timer and its handler are created only once, and started on every Show. A second
+            ' Show during the wait resets the count and reference position without adding another
+            ' Tick handler.
             If ToolTip_Timer Is Nothing Then
                 ToolTip_Timer = New Timer
                 AddHandler ToolTip_Timer.Tick, AddressOf ToolTip_Timer_Elapsed
-                ToolTip_Timer.Start()
             End If
+            ToolTip_Timer.Start()
 
         End Sub
 
@@ -464,7 +519,7 @@ Namespace Windows.Forms
             ' Sets the field directly, bypassing the Text setter, so Nothing is not turned into ""
             ' and no recalculation happens here.
             _Text = Text
-            ShowToolTip()
+            Show()
         End Sub
         Public Sub ShowWindow(ByVal Position As Point)
 
@@ -525,9 +580,15 @@ Namespace Windows.Forms
         Friend Sub Show()
 
             BackColor = refTT._BackColor
-            ' Shows the window without activating it, so keyboard focus stays where it was.
-            ' Reading Handle here creates the window if needed.
-            Declarations.SetWindowPos(Handle, IntPtr.Zero, refTT._Position.X, refTT._Position.Y, refTT._Width, refTT._Height, Win32.ShowWindowPosition.swpNoActivate Or Win32.ShowWindowPosition.swpShowWindow)
+            If Environment.OSVersion.Platform <> PlatformID.Win32NT Then
+                ' user32 is there on Windows alone.
+                SetBounds(refTT._Position.X, refTT._Position.Y, refTT._Width, refTT._Height)
+                Visible = True
+            Else
+                ' Shows the window without activating it, so keyboard focus stays where it was.
+                ' Reading Handle here creates the window if needed.
+                Declarations.SetWindowPos(Handle, IntPtr.Zero, refTT._Position.X, refTT._Position.Y, refTT._Width, refTT._Height, Win32.ShowWindowPosition.swpNoActivate Or Win32.ShowWindowPosition.swpShowWindow)
+            End If
             ' Graphics and GetControl stay Nothing until the first popup is shown.
             refTT._Graphics = CreateGraphics
             refTT._refControl = Me
@@ -557,11 +618,11 @@ Namespace Windows.Forms
             Get
                 Dim cp As System.Windows.Forms.CreateParams = MyBase.CreateParams
                 cp.Caption = "sydarioToolTip(NativeWindow)"
-                ' The style is replaced, not combined, so no base styles are kept.
-                cp.Style = &H80000000
+                ' Of the base style only WS_VISIBLE is kept next to WS_POPUP.
+                cp.Style = &H80000000 Or (cp.Style And &H10000000)
                 ' Keeps the popup above other windows. As a tool window, it gets no taskbar
                 ' button.
-                cp.ExStyle = Win32.windowStylesextended.WS_EX_TOPMOST Or Win32.windowStylesextended.WS_EX_TOOLWINDOW
+                cp.ExStyle = Win32.WindowStylesEx.wsTopMost Or Win32.WindowStylesEx.wsToolWindow
                 Return cp
             End Get
         End Property
