@@ -31,9 +31,22 @@ Public Class MenuAndToolTipTests
     ''' Moves the mouse over the row at Y of the menu's window and clicks there.
     ''' </summary>
     Private Shared Sub ClickRow(ByVal Menu As ContextMenu, ByVal Y As Integer)
-        Mouse.Send(Menu.PW, &H200, 20, Y, 0)
+        Hover(Menu, Y)
         Mouse.Click(Menu.PW, 20, Y)
         Application.DoEvents()
+    End Sub
+
+    ''' <summary>
+    ''' Puts the pointer over the row at Y, so that the window system agrees with the message.
+    ''' </summary>
+    Private Shared Sub Hover(ByVal Menu As ContextMenu, ByVal Y As Integer)
+        System.Windows.Forms.Cursor.Position = Menu.PW.PointToScreen(New Point(20, Y))
+        ' Pointer motion still queued from an earlier test lands first.
+        For i As Integer = 1 To 5
+            Application.DoEvents()
+            Threading.Thread.Sleep(10)
+        Next
+        Mouse.Send(Menu.PW, &H200, 20, Y, 0)
     End Sub
 
     <Fact>
@@ -84,7 +97,7 @@ Public Class MenuAndToolTipTests
         Menu.DelayShowHideChildrenMenu = 100
         Menu.Show(Form, New Point(100, 100))
         Dim Child As ContextMenu = Menu.MenuItems.Items(5).ParentMenu
-        Mouse.Send(Menu.PW, &H200, 20, 75, 0)
+        Hover(Menu, 75)
         Assert.False(Child.IsShow)
         Dim Until As Date = Now.AddSeconds(3)
         Do Until Child.IsShow OrElse Now > Until
