@@ -283,7 +283,7 @@ Public Class PropertiesItemsCollection
         End Get
     End Property
 
-    Default Public ReadOnly Property Items(ByVal Index As Integer) As PropertiesItem
+    Default Public ReadOnly Property Item(ByVal Index As Integer) As PropertiesItem
         Get
 
             ' Indexes above the last item are clamped to it; for example, Count 3 and Index 7

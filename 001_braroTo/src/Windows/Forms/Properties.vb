@@ -533,6 +533,8 @@ Partial Public Class Properties
 
     Private Sub VScrollBar1_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles VScrollBar1.ValueChanged
         If _Col Is Nothing OrElse _Col.Count = 0 Then Exit Sub
+        ' Resize can scroll before the first paint has chosen the current item.
+        If refItem Is Nothing Then refItem = _Col(_CursorIndex)
 
         Panel1.Focus()
         TT.Close()
