@@ -19,6 +19,7 @@ Public Class ExampleForm
     Private WithEvents MenuLabel As New Label
     Private Menu As New braroTo.sydarioContextMenu.ContextMenu
     Private Tip As braroTo.Windows.Forms.ToolTip
+    Private Grid As New braroTo.Windows.Forms.Properties
 
     Public Sub New()
         Text = "braroTo example"
@@ -71,6 +72,17 @@ Public Class ExampleForm
         Tip = New braroTo.Windows.Forms.ToolTip(MenuLabel)
         Tip.Text = "A braroTo tooltip"
         Tip.DelayShowToolTip = 5
+
+        Grid.SetBounds(10, 235, 300, 130)
+        Grid.LabelEdit = True
+        Grid.Items.Add("Yes/no", True, False)
+        Grid.Items.Add("List", 0, New String() {"One", "Two", "Three"}, 0)
+        Grid.Items.Add("Text", "Some text", "")
+        Grid.Items.Add("Number", 5, 0, 10, 0)
+        Grid.Items.Add("Colour", Color.SteelBlue, Color.Black)
+        Grid.Items.Add("Font", Font, Font)
+        Grid.Items.Add("Image", New Bitmap(16, 16))
+        Controls.Add(Grid)
     End Sub
 
     Private Sub AboutButton_Click(ByVal sender As Object, ByVal e As EventArgs) Handles AboutButton.Click
