@@ -69,28 +69,28 @@ Public Class DXSound
     Private SecBufVolume As Integer
 
     ''' <param name="Control">Как правило форма, на которой пишется программа.</param>
-    Public Sub New(ByVal Control As Windows.Forms.Control)
+    Public Sub New(ByVal Control As System.Windows.Forms.Control)
         NewNow(Control, False, "")
     End Sub
     ''' <param name="Control">Как правило форма, на которой пишется программа.</param>
-    Public Sub New(ByVal Control As Windows.Forms.Control, ByVal Path As String)
+    Public Sub New(ByVal Control As System.Windows.Forms.Control, ByVal Path As String)
         NewNow(Control, False, Path)
     End Sub
     ''' <param name="Control">Как правило форма, на которой пишется программа.</param>
     ''' <param name="GlobalFocus">Переменная разрешения получения фокуса при нахождении окна ВНЕ. Если не включить - звук проигрываться не будет!</param>
-    Public Sub New(ByVal Control As Windows.Forms.Control, ByVal GlobalFocus As Boolean)
+    Public Sub New(ByVal Control As System.Windows.Forms.Control, ByVal GlobalFocus As Boolean)
         NewNow(Control, GlobalFocus, "")
     End Sub
     ''' <param name="Control">Как правило форма, на которой пишется программа.</param>
     ''' <param name="GlobalFocus">Переменная разрешения получения фокуса при нахождении окна ВНЕ. Если не включить - звук проигрываться не будет!</param>
-    Public Sub New(ByVal Control As Windows.Forms.Control, ByVal GlobalFocus As Boolean, ByVal Path As String)
+    Public Sub New(ByVal Control As System.Windows.Forms.Control, ByVal GlobalFocus As Boolean, ByVal Path As String)
         NewNow(Control, GlobalFocus, Path)
     End Sub
     ''' <summary>
     ''' Flags stored on desc apply to every buffer created later, so GlobalFocus must be set here,
     ''' before any Search.
     ''' </summary>
-    Private Sub NewNow(ByVal Control As Windows.Forms.Control, ByVal GlobalFocus As Boolean, ByVal Path As String)
+    Private Sub NewNow(ByVal Control As System.Windows.Forms.Control, ByVal GlobalFocus As Boolean, ByVal Path As String)
         Device = New Device
         Device.SetCooperativeLevel(Control, CooperativeLevel.Priority)
         desc = New BufferDescription

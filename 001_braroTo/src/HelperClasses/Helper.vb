@@ -74,6 +74,15 @@ Partial Public NotInheritable Class Helper
 
     Public Shared Function Beep(ByVal SoundType As MessageBeepEnum) As Integer
         '----------------------------------------------------------------------------------------------------------------------------------------------------------
+        ' user32 is there on Windows alone.
+        If Environment.OSVersion.Platform <> PlatformID.Win32NT Then
+            Select Case SoundType
+                Case MessageBeepEnum.Critical : Media.SystemSounds.Hand.Play()
+                Case MessageBeepEnum.Exclamation : Media.SystemSounds.Exclamation.Play()
+                Case Else : Media.SystemSounds.Beep.Play()
+            End Select
+            Return 1
+        End If
         Return braroTo.Win32.Declarations.MessageBeep(SoundType)
     End Function
 
@@ -94,12 +103,17 @@ Partial Public NotInheritable Class Helper
         '----------------------------------------------------------------------------------------------------------------------------------------------------------
         Dim State As Integer
 
+        ' sensapi is there on Windows alone: elsewhere a network interface that is up counts as a
+        ' connection.
+        If Environment.OSVersion.Platform <> PlatformID.Win32NT Then
+            If Net.NetworkInformation.NetworkInterface.GetIsNetworkAvailable() Then Return INetStateEnum.InternetConnect
+            Return INetStateEnum.InterfaceDisconnect
+        End If
         If braroTo.Win32.Declarations.IsNetworkAlive(State) Then
             Select Case State
                 Case 0 : Return INetStateEnum.InterfaceDisconnect
                 Case 1 : Return INetStateEnum.InternetDisconnect
-                Case 2
-                Case 3 : Return INetStateEnum.InternetConnect
+                Case 2, 3 : Return INetStateEnum.InternetConnect
             End Select
         Else : Return INetStateEnum.Error
         End If

@@ -69,7 +69,10 @@ Partial Public NotInheritable Class Helper
 
             Dim Best As StateStatus
 
-            If braroTo.Win32.Declarations.SRSetRestorePoint(RestorePoint, Best) = True Then
+            ' SrClient is there on Windows alone; elsewhere the host refuses the point.
+            If Environment.OSVersion.Platform <> PlatformID.Win32NT Then
+                RaiseEvent ReturnState(False)
+            ElseIf braroTo.Win32.Declarations.SRSetRestorePoint(RestorePoint, Best) = True Then
                 ' End must carry the sequence number returned by Begin so the same change is
                 ' closed. Only the End call's result is reported.
                 RestorePoint.EventType = TypeOfEvent.EndSystemChange

@@ -47,7 +47,6 @@ Namespace Windows.Forms
             '
             Me.ImageList1.ColorDepth = System.Windows.Forms.ColorDepth.Depth32Bit
             Me.ImageList1.ImageSize = New System.Drawing.Size(16, 16)
-            Me.ImageList1.ImageStream = CType(resources.GetObject("ImageList1.ImageStream"), System.Windows.Forms.ImageListStreamer)
             Me.ImageList1.TransparentColor = System.Drawing.Color.Transparent
             '
             'FoldersView

@@ -22,6 +22,10 @@ Namespace Windows.Forms
             ' serialize the default.
             _SelectedForeColor = Color.Black
             _ShowErrorMsg = False
+            ' Blank placeholders: removable, fixed, CD-ROM, network, folder, open folder.
+            For I As Integer = 1 To 6
+                ImageList1.Images.Add(New Bitmap(16, 16))
+            Next
 
         End Sub
 
@@ -57,7 +61,7 @@ Namespace Windows.Forms
             ' Hidden folders are listed only when both settings say to show them.
             Dim baseReg As RegistryKey = Registry.CurrentUser.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\Explorer\Advanced")
             'Check the visibility-status of hidden files
-            If Convert.ToInt32(baseReg.GetValue("Hidden", 2)) = 2 OrElse Convert.ToInt32(baseReg.GetValue("ShowSuperHidden", 0)) = 0 Then
+            If baseReg Is Nothing OrElse Convert.ToInt32(baseReg.GetValue("Hidden", 2)) = 2 OrElse Convert.ToInt32(baseReg.GetValue("ShowSuperHidden", 0)) = 0 Then
                 SearchHidden = False
             Else
                 SearchHidden = True
@@ -74,7 +78,15 @@ Namespace Windows.Forms
             Drives = Directory.GetLogicalDrives
             For Each Driv As String In Drives
                 drive = Driv
-                Call SHGetFileInfo(drive, 0, shfi, Marshal.SizeOf(GetType(shFileInfo)), 17153)
+                Dim Kind As Integer
+                If Environment.OSVersion.Platform = PlatformID.Win32NT Then
+                    Call Declarations.SHGetFileInfo(drive, 0, shfi, Marshal.SizeOf(GetType(shFileInfo)), 17153)
+                    Kind = Declarations.GetDriveType(drive)
+                Else
+                    ' shell32 and kernel32 are there on Windows alone.
+                    shfi.szDisplayName = drive
+                    Kind = New DriveInfo(drive).DriveType
+                End If
                 Dim g As Graphics = Me.CreateGraphics()
                 ' An empty child node is a placeholder that makes the drive expandable.
                 ' BeforeExpand replaces it with the real subfolders.
@@ -95,7 +107,7 @@ Namespace Windows.Forms
                 End Try
                 ' Other drive types keep the tree's default ImageIndex, which the designer sets to
                 ' 4.
-                Select Case GetDriveType(drive)
+                Select Case Kind
                     Case DriveType.Removable
                         newNode.ImageIndex = 0
                         newNode.SelectedImageIndex = 0
@@ -312,6 +324,8 @@ Namespace Windows.Forms
         ''' </summary>
         Private Function CorrectPath(ByVal Path As String) As String
             Dim tempPath As String
+            ' Off Windows the path has no drive letter: only the separators change.
+            If Environment.OSVersion.Platform <> PlatformID.Win32NT Then Return Path.Replace("\", "/")
             Dim RegexObj As New System.Text.RegularExpressions.Regex("^(.*?)\W\W(.?)(:.)*")
             tempPath = System.Text.RegularExpressions.Regex.Match(Path, ".:").Value
             tempPath = RegexObj.Replace(Path, tempPath)
