@@ -20,6 +20,10 @@ Public Class ExampleForm
     Private Menu As New braroTo.sydarioContextMenu.ContextMenu
     Private Tip As braroTo.Windows.Forms.ToolTip
     Private Grid As New braroTo.Windows.Forms.Properties
+    Private Folders As New braroTo.Windows.Forms.FoldersView
+    Private WithEvents SoundButton As New Button
+    Private WithEvents BugButton As New Button
+    Private Sound As braroTo.HelperClasses.DXSound
 
     Public Sub New()
         Text = "braroTo example"
@@ -83,6 +87,18 @@ Public Class ExampleForm
         Grid.Items.Add("Font", Font, Font)
         Grid.Items.Add("Image", New Bitmap(16, 16))
         Controls.Add(Grid)
+
+        Folders.SetBounds(320, 235, 180, 130)
+        SoundButton.Text = "Play a sound"
+        SoundButton.SetBounds(510, 235, 120, 25)
+        BugButton.Text = "Report an error"
+        BugButton.SetBounds(510, 265, 120, 25)
+        Controls.AddRange(New Control() {Folders, SoundButton, BugButton})
+        ' The silent WAV files beside the example; DirectSound here is a silent stand-in.
+        Sound = New braroTo.HelperClasses.DXSound(Me, IO.Path.Combine(Application.StartupPath, "Sounds"))
+        Sound.Search()
+        Sound.Enabled = True
+        Sound.GlobalVolume = 80
     End Sub
 
     Private Sub AboutButton_Click(ByVal sender As Object, ByVal e As EventArgs) Handles AboutButton.Click
@@ -117,6 +133,19 @@ Public Class ExampleForm
 
     Private Sub MenuLabel_MouseLeave(ByVal sender As Object, ByVal e As EventArgs) Handles MenuLabel.MouseLeave
         Tip.Close()
+    End Sub
+
+    Private Sub SoundButton_Click(ByVal sender As Object, ByVal e As EventArgs) Handles SoundButton.Click
+        Sound.Play("bell")
+        SoundButton.Text = "Playing: bell"
+    End Sub
+
+    Private Sub BugButton_Click(ByVal sender As Object, ByVal e As EventArgs) Handles BugButton.Click
+        Try
+            Throw New InvalidOperationException("An example error")
+        Catch ex As Exception
+            braroTo.Dialogs.BugDialog.ShowDialog(ex, "braroTo example error")
+        End Try
     End Sub
 
     <STAThread>

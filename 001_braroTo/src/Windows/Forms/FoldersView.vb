@@ -324,8 +324,9 @@ Namespace Windows.Forms
         ''' </summary>
         Private Function CorrectPath(ByVal Path As String) As String
             Dim tempPath As String
-            ' Off Windows the path has no drive letter: only the separators change.
-            If Environment.OSVersion.Platform <> PlatformID.Win32NT Then Return Path.Replace("\", "/")
+            ' Off Windows the path has no drive letter: only the separators change, and the root's
+            ' own "/" stands for the first one ("/\usr" is "/usr").
+            If Environment.OSVersion.Platform <> PlatformID.Win32NT Then Return Path.Replace("\", "/").Replace("//", "/")
             Dim RegexObj As New System.Text.RegularExpressions.Regex("^(.*?)\W\W(.?)(:.)*")
             tempPath = System.Text.RegularExpressions.Regex.Match(Path, ".:").Value
             tempPath = RegexObj.Replace(Path, tempPath)
