@@ -2,7 +2,7 @@ Imports braroTo.Windows.Forms
 
 Public Class ControlsTests
 
-    Private Shared Function Host(ByVal Item As Control) As Control
+    Friend Shared Function Host(ByVal Item As Control) As Control
         Dim Form As New System.Windows.Forms.Form
         Form.Controls.Add(Item)
         Form.Show()

@@ -4,9 +4,7 @@ Imports System.Linq
 Public Class HelperAndDialogTests
 
     Private Shared Function NewFolder() As String
-        Dim Dir As String = IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName())
-        IO.Directory.CreateDirectory(Dir)
-        Return Dir
+        Return HelperClassesTests.NewFolder()
     End Function
 
     ''' <summary>

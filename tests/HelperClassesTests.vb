@@ -6,7 +6,7 @@ Imports System.Linq
 
 Public Class HelperClassesTests
 
-    Private Shared Function NewFolder() As String
+    Friend Shared Function NewFolder() As String
         Dim Dir As String = IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName())
         IO.Directory.CreateDirectory(Dir)
         Return Dir

@@ -3,10 +3,7 @@ Imports braroTo.Windows.Forms
 Public Class MoreControlsTests
 
     Private Shared Function Host(ByVal Item As Control) As Control
-        Dim Form As New System.Windows.Forms.Form
-        Form.Controls.Add(Item)
-        Form.Show()
-        Return Item
+        Return ControlsTests.Host(Item)
     End Function
 
     <Fact>
