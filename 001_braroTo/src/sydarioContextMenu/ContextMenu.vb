@@ -283,12 +283,8 @@ Public Class ContextMenu
         Using G As Graphics = Graphics.FromImage(New Bitmap(1, 1))
             For Each Item As MenuItem In _MIs._Items
                 If Not Item._Visible Then Continue For
-                If Item._Text = "-" Then
-                    ItemsHeight += _Separate._Height + _Separate._SpaceHeight * 2
-                Else
-                    If Item._Height < 0 Then ItemsHeight += _MIs._DefaultHeight Else ItemsHeight += Item._Height
-                    Widest = Math.Max(Widest, CInt(Math.Ceiling(G.MeasureString(Item._Text, Item._Font).Width)))
-                End If
+                ItemsHeight += RowHeight(Item)
+                If Item._Text <> "-" Then Widest = Math.Max(Widest, CInt(Math.Ceiling(G.MeasureString(Item._Text, Item._Font).Width)))
             Next
         End Using
         Dim TitleWidth As Integer
@@ -494,6 +490,15 @@ Public Class ContextMenu
     ''' Both focus and selection overwrite _SelectedItem, so it holds whichever of the two happened
     ''' last.
     ''' </summary>
+    ''' <summary>
+    ''' The height of an item's row: a separator takes its line and the space around it.
+    ''' </summary>
+    Friend Function RowHeight(ByVal Item As MenuItem) As Integer
+        If Item._Text = "-" Then Return _Separate._Height + _Separate._SpaceHeight * 2
+        If Item._Height < 0 Then Return _MIs._DefaultHeight
+        Return Item._Height
+    End Function
+
     Friend Sub OnFocused(ByVal e As MenuItem)
         _SelectedItem = e
         MenuItem.CM = Me

@@ -27,15 +27,6 @@ Namespace sydarioContextMenu
     End Sub
 
     ''' <summary>
-    ''' The height of an item's row: a separator takes its line and the space around it.
-    ''' </summary>
-    Private Function RowHeight(ByVal Item As MenuItem) As Integer
-      If Item._Text = "-" Then Return refCM._Separate._Height + refCM._Separate._SpaceHeight * 2
-      If Item._Height < 0 Then Return refCM._MIs._DefaultHeight
-      Return Item._Height
-    End Function
-
-    ''' <summary>
     ''' Another popup of the tree was entered: a popup whose child is open keeps that row lit and
     ''' its child open; the others clear their highlight.
     ''' </summary>
@@ -68,7 +59,7 @@ Namespace sydarioContextMenu
       For i As Integer = 0 To refCM._MIs._Items.Count - 1
         MI = refCM._MIs._Items(i)
         If MI._Visible Then
-          tempInt = RowHeight(MI)
+          tempInt = refCM.RowHeight(MI)
           If e.Y >= NextTopPos AndAlso e.Y < NextTopPos + tempInt Then
             Index = i
             Row = New Rectangle(refCM._MenuItemsRectangle.X, NextTopPos, refCM._MenuItemsRectangle.Width, tempInt)
@@ -179,7 +170,7 @@ Namespace sydarioContextMenu
       For i As Integer = 0 To refCM._MIs._Items.Count - 1
         MI = refCM._MIs._Items(i)
         If Not MI._Visible Then Continue For
-        tempInt = RowHeight(MI)
+        tempInt = refCM.RowHeight(MI)
         tempRectangle = New Rectangle(refCM._MenuItemsRectangle.X, NextTopPos, refCM._MenuItemsRectangle.Width, tempInt)
 
         If MI._Text = "-" Then
