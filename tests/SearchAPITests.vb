@@ -104,6 +104,12 @@ Public Class SearchAPITests
         Try
             Form.ComboBox2.SelectedIndex = 2
             Assert.Contains("Declare Unicode Sub Sleep Lib", ShowCode(Form, 1, "Sleep"))
+            ' With the structures first, the Declare follows a line marker and still gets it.
+            Form.ToolStripComboBox1.SelectedIndex = 0
+            ShowCode(Form, 0, "GetWindowPlacement")
+            Form.ToolStripButton9.PerformClick()
+            Assert.False(Form.ToolStripButton9.Checked)
+            Assert.Contains("Declare Unicode Function GetWindowPlacement Lib", Form.RichTextBox1.Text)
             ' Structures take no charset, and the choice is closed to them.
             Form.ComboBox1.SelectedIndex = 2
             Assert.False(Form.ComboBox2.Enabled)
