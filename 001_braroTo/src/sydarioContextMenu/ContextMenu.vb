@@ -487,10 +487,6 @@ Public Class ContextMenu
         End Set
     End Property
     ''' <summary>
-    ''' Both focus and selection overwrite _SelectedItem, so it holds whichever of the two happened
-    ''' last.
-    ''' </summary>
-    ''' <summary>
     ''' The height of an item's row: a separator takes its line and the space around it.
     ''' </summary>
     Friend Function RowHeight(ByVal Item As MenuItem) As Integer
@@ -499,6 +495,10 @@ Public Class ContextMenu
         Return Item._Height
     End Function
 
+    ''' <summary>
+    ''' Both focus and selection overwrite _SelectedItem, so it holds whichever of the two happened
+    ''' last.
+    ''' </summary>
     Friend Sub OnFocused(ByVal e As MenuItem)
         _SelectedItem = e
         MenuItem.CM = Me
