@@ -209,6 +209,13 @@ Namespace Windows.Forms
     End Sub
 
     ''' <summary>
+    ''' NewValue held to the range that Value accepts, Minimum to Maximum - LargeChange.
+    ''' </summary>
+    Private Function InRange(ByVal NewValue As Integer) As Integer
+        Return Math.Max(_Minimum, Math.Min(_Maximum - _LargeChange, NewValue))
+    End Function
+
+    ''' <summary>
     ''' Raises OwnerDraw for the track between the arrows; returns whether the base drawing stays.
     ''' </summary>
     Private Function RaiseBackgroundOwnerDraw(ByVal [Event] As OwnerDrawEventEnum, ByVal G As System.Drawing.Graphics) As Boolean
@@ -259,7 +266,7 @@ Namespace Windows.Forms
         If ValueVector = 0 Then Exit Sub
         LargeValueTimer.Stop()
         If DelayLoop < 8 Then
-            _Value = Math.Max(_Minimum, Math.Min(_Maximum - _LargeChange, _Value + _LargeChange * ValueVector))
+            _Value = InRange(_Value + _LargeChange * ValueVector)
             CalculateScrollButtonHeightAndTop()
         End If
         DelayLoop = 0
@@ -622,7 +629,7 @@ Namespace Windows.Forms
                 Exit Sub
             End If
         End If
-        _Value = Math.Max(_Minimum, Math.Min(_Maximum - _LargeChange, _Value + ValueVector))
+        _Value = InRange(_Value + ValueVector)
         CalculateScrollButtonHeightAndTop()
 
 
@@ -681,7 +688,7 @@ Namespace Windows.Forms
         ' has already stepped and nothing more is added.
         If DelayLoop < 8 Then
             DelayLoop = 0
-            _Value = Math.Max(_Minimum, Math.Min(_Maximum - _LargeChange, _Value + ValueVector))
+            _Value = InRange(_Value + ValueVector)
             CalculateScrollButtonHeightAndTop()
             RaiseEvent ValueChanged(Me, EventArgs.Empty)
         End If
