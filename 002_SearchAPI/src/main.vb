@@ -359,7 +359,8 @@ Public Class main
         CorrectCode = Regex.Replace(InCode, "Integer", "Short")
         CorrectCode = Regex.Replace(CorrectCode, "Long", "Integer")
         ' Puts the ComboBox2 choice (Ansi, Auto or Unicode) after a Declare at the start of each
-        ' line or after a ChrW(12) line marker; this is why ComboBox2 is enabled only for Function and Sub.
+        ' line or after a ChrW(12) line marker; this is why ComboBox2 is enabled only for Function
+        ' and Sub.
         CorrectCode = Regex.Replace(CorrectCode, "((?:^|\f)Declare )", "$1" & Me.ComboBox2.Text & " ", RegexOptions.Multiline)
         If Me.ComboBox1.SelectedIndex < 2 Then
             ' After the closing quote of the Lib or Alias string and the opening bracket, a first
