@@ -15,7 +15,7 @@ Public Class HelperClassesTests
     <Fact>
     Public Sub Resource_ReadsKeysByGroupAndReportsMissingOnes()
         Dim Dir As String = NewFolder()
-        IO.File.WriteAllText(IO.Path.Combine(Dir, "English.txt"), "[ONE]" & vbCrLf & "1 = First" & vbCrLf & "2 = Second _line" & vbCrLf & "[TWO]" & vbCrLf & "1 = Other" & vbCrLf, New Text.UTF8Encoding(True))
+        IO.File.WriteAllText(IO.Path.Combine(Dir, "English.txt"), "[ONE]" & vbCrLf & "1 = First" & vbCrLf & "2 = Second _line" & vbCrLf & "[TWO]" & vbCrLf & "1 = Other" & vbCrLf & "3 = %2 of %1, a=b" & vbCrLf, New Text.UTF8Encoding(True))
         Dim Res As New Resource()
         Res.ExtensionFile = ".txt"
         Res.DirPath = Dir
@@ -26,6 +26,19 @@ Public Class HelperClassesTests
         ' Without a group, the last one asked for is searched again.
         Assert.Equal("Second" & Environment.NewLine & "line", Res.GetString("2"))
         Assert.Equal("<Not found>", Res.GetString("9", "TWO"))
+        ' Each %n takes its own argument, and a value keeps its own equals signs.
+        Assert.Equal("5 of 2, a=b", Res.GetString("3", New Object() {2, 5}, "TWO"))
+        ' A line read by number starts at the top although the reader has read ahead.
+        Assert.Equal("[TWO]", Res.GetString(4))
+
+        IO.File.WriteAllText(IO.Path.Combine(Dir, "Russian.txt"), "[ONE]" & vbCrLf & "1 = Первый" & vbCrLf, New Text.UTF8Encoding(True))
+        Assert.Equal(2, Res.Search())
+        Assert.Equal(2, Res.GetCountLanguage)
+        Res.SelectedNameLanguage = "English"
+        Assert.Equal("First", Res.GetString("1", "ONE"))
+        ' The same name asked again after a switch comes from the new language.
+        Res.SelectedNameLanguage = "Russian"
+        Assert.Equal("Первый", Res.GetString("1", "ONE"))
         Res.Close()
     End Sub
 

@@ -36,6 +36,10 @@ Public Class SearchAPITests
             Assert.Contains("Declare Auto Function GetWindowRect Lib ""user32"" Alias ""GetWindowRect"" (ByVal hwnd As Integer, ByRef lpRect As RECT) As Integer", Code)
             Assert.Contains("Structure RECT" & vbLf & "  Public Left As Integer" & vbLf, Code)
             Assert.Contains("End Structure", Code)
+            ' A later parameter As Any gets its marshalling attribute.
+            Assert.Contains(", <MarshalAs(UnmanagedType.AsAny)> ByRef Source As Object,", ShowCode(Form, 1, "CopyMemory"))
+            ' A typed bracket is taken as text.
+            Assert.Equal("", ShowCode(Form, 0, "GetWindowRect(").Trim())
         Finally
             Form.Close()
         End Try
@@ -69,6 +73,24 @@ Public Class SearchAPITests
             Form.ToolStripButton6.PerformClick()
             Assert.True(Form.ToolStripButton6.Checked)
             Assert.Contains("GetTickCount", Form.RichTextBox1.Text)
+        Finally
+            Form.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub NameBox_FiltersThePopupByTheTypedPrefix()
+        Dim Form As main = OpenMain()
+        Try
+            Form.ToolStripComboBox1.SelectedIndex = 0
+            Form.ComboBox4.Focus()
+            Application.DoEvents()
+            Form.ComboBox4.Text = "GetWindowR"
+            Mouse.Key(Form.ComboBox4, Keys.R)
+            Assert.EndsWith(": 1", Form.ToolStripStatusLabel2.Text)
+            Form.ComboBox4.Text = "GetWindow["
+            Mouse.Key(Form.ComboBox4, Keys.OemOpenBrackets)
+            Assert.EndsWith(": 0", Form.ToolStripStatusLabel2.Text)
         Finally
             Form.Close()
         End Try

@@ -240,9 +240,9 @@ Public Class main
 
         Select Case Me.ComboBox1.SelectedIndex
             Case 0
-                ' The typed ComboBox4 text becomes part of the pattern. Matching ignores case only
-                ' while ToolStripButton6 is checked.
-                temp = Regex.Match(SelectedDocument, "^Declare Function " & Me.ComboBox4.Text & "\s[^\n]+\n", reOptions).Value
+                ' The typed ComboBox4 text, escaped, becomes part of the pattern. Matching ignores case
+                ' only while ToolStripButton6 is checked.
+                temp = Regex.Match(SelectedDocument, "^Declare Function " & Regex.Escape(Me.ComboBox4.Text) & "\s[^\n]+\n", reOptions).Value
                 SelectedType = temp
                 If Me.ToolStripButton9.Checked Then
                     ' When ToolStripButton9 is checked, the declaration comes first and the
@@ -253,10 +253,10 @@ Public Class main
                     Code = SearghLinks(temp) & temp & ChrW(12) & ChrW(12)
                 End If
 
-                Code = Regex.Replace(Code, " (" & Me.ComboBox4.Text & ") Lib", " \highlight3 $1\highlight0  Lib")
+                Code = Regex.Replace(Code, " (" & Regex.Escape(Me.ComboBox4.Text) & ") Lib", " \highlight3 $1\highlight0  Lib")
 
             Case 1
-                temp = Regex.Match(SelectedDocument, "^Declare Sub " & Me.ComboBox4.Text & "\s[^\n]+\n", reOptions).Value
+                temp = Regex.Match(SelectedDocument, "^Declare Sub " & Regex.Escape(Me.ComboBox4.Text) & "\s[^\n]+\n", reOptions).Value
                 SelectedType = temp
 
                 If Me.ToolStripButton9.Checked Then
@@ -265,12 +265,12 @@ Public Class main
                     Code = SearghLinks(temp) & temp & ChrW(12) & ChrW(12)
                 End If
 
-                Code = Regex.Replace(Code, " (" & Me.ComboBox4.Text & ") Lib", " \highlight3 $1\highlight0  Lib")
+                Code = Regex.Replace(Code, " (" & Regex.Escape(Me.ComboBox4.Text) & ") Lib", " \highlight3 $1\highlight0  Lib")
 
             Case 2
                 ' A Type block is its header line plus the following lines that start with
                 ' whitespace; the lines must end in \r\n.
-                temp = Regex.Match(SelectedDocument, "Type " & Me.ComboBox4.Text & "\s[^\r]*\r\n(\s[^\r]+\r\n)*", reOptions).Value
+                temp = Regex.Match(SelectedDocument, "Type " & Regex.Escape(Me.ComboBox4.Text) & "\s[^\r]*\r\n(\s[^\r]+\r\n)*", reOptions).Value
                 ' Each member line of a Type block, meaning three spaces not followed by a comment
                 ' quote, gets a ChrW(12) line marker and "Public ". The next line removes the
                 ' marker where four or more spaces follow it.
@@ -288,12 +288,12 @@ Public Class main
                     Code = SearghLinks(temp) & temp & ChrW(12) & ChrW(12)
                 End If
 
-                Code = Regex.Replace(Code, "(Structure )(" & Me.ComboBox4.Text & ")\s", "$1\highlight3 $2\highlight0 ")
+                Code = Regex.Replace(Code, "(Structure )(" & Regex.Escape(Me.ComboBox4.Text) & ")\s", "$1\highlight3 $2\highlight0 ")
 
             Case Else
-                Code = Regex.Match(SelectedDocument, "^Const " & Me.ComboBox4.Text & "\s[^\n]*\n", reOptions).Value
+                Code = Regex.Match(SelectedDocument, "^Const " & Regex.Escape(Me.ComboBox4.Text) & "\s[^\n]*\n", reOptions).Value
                 SelectedType = Code
-                Code = Regex.Replace(Code, "(Const )(" & Me.ComboBox4.Text & ")\s", "$1\highlight3 $2\highlight0  ")
+                Code = Regex.Replace(Code, "(Const )(" & Regex.Escape(Me.ComboBox4.Text) & ")\s", "$1\highlight3 $2\highlight0  ")
 
         End Select
 
@@ -372,7 +372,7 @@ Public Class main
         ' This must run before the " Any" rename on the next line, which removes the "As Any" this
         ' pattern looks for. Only parameters after a comma are matched, so a first parameter gets
         ' no attribute.
-        CorrectCode = Regex.Replace(CorrectCode, ", (\w+ As Any)", ", \cf3<MarshalAs(UnmanagedType.AsAny)> \cf0 $1")
+        CorrectCode = Regex.Replace(CorrectCode, ", ((?:ByRef |ByVal )?\w+ As Any)", ", \cf3<MarshalAs(UnmanagedType.AsAny)> \cf0 $1")
         CorrectCode = Regex.Replace(CorrectCode, " Any", " Object")
         CorrectCode = Regex.Replace(CorrectCode, "^(\s+)[^\w]+", "$1", RegexOptions.Multiline)
     End Function
@@ -414,7 +414,7 @@ Public Class main
             End If
 
             For i = 0 To max
-                If Regex.IsMatch(Convert.ToString(Me.ComboBox4.Items(i)), "^" & Me.ComboBox4.Text, r) Then
+                If Regex.IsMatch(Convert.ToString(Me.ComboBox4.Items(i)), "^" & Regex.Escape(Me.ComboBox4.Text), r) Then
                     ReDim Preserve newItems(popCount)
                     newItems(popCount) = Convert.ToString(Me.ComboBox4.Items(i))
                     popCount += 1

@@ -67,6 +67,7 @@ Public Class Resource
     Public Function GetString(ByVal NumberLine As Integer) As String 'получить строку по её номеру
         If _AllCountLanguage = -1 Then Return ""
         Try
+            SR.DiscardBufferedData()
             SR.BaseStream.Seek(0, IO.SeekOrigin.Begin) 'начинаем чтение сначало
             For i As Integer = 1 To NumberLine - 1 'пропускаем строки до нужной линии
                 SR.ReadLine()
@@ -115,6 +116,7 @@ Public Class Resource
             For i As Integer = 0 To _AllLanguagesNames.Length - 1
                 If Value = _AllLanguagesNames(i) Then
                     _NowLink = i
+                    saveLastValue = Nothing 'the cached value belongs to the file being closed
                     If Not SR Is Nothing Then
                         SR.Close()
                     End If
@@ -136,7 +138,7 @@ Public Class Resource
     End Property
     Public ReadOnly Property GetCountLanguage() As Integer 'получить количество найденных языков
         Get
-            Return _AllCountLanguage + 1
+            Return Math.Max(_AllCountLanguage, 0)
         End Get
     End Property
 
@@ -239,7 +241,7 @@ Public Class Resource
                 End If
                 If Flag_Namespace = 1 AndAlso System.Text.RegularExpressions.Regex.Match(Line, "^" & Name & "[ ]*[=][ ]*").Success Then '======Проверяем имя======
                     '=========================================================
-                    ReturnStrings = System.Text.RegularExpressions.Regex.Replace(Line, "^.+[ ]*[=][ ]*", "") 'вырезаем имя
+                    ReturnStrings = System.Text.RegularExpressions.Regex.Replace(Line, "^.+?[ ]*[=][ ]*", "") 'вырезаем имя
                     FileNotFound = 1
                     Exit Do
                 End If
@@ -260,9 +262,11 @@ return1:
         If Not ReturnStrings Is Nothing AndAlso FileNotFound = 1 Then
             If Not Arguments Is Nothing Then 'если в функции заданые аргументы то подставляем их
                 Dim ArgumentString As String
+                Dim Number As Integer
                 For Each i As Object In Arguments
                     ArgumentString = CStr(i)
-                    If Not ArgumentString Is Nothing Then ReturnStrings = System.Text.RegularExpressions.Regex.Replace(ReturnStrings, "%(.*)", ArgumentString & "$1")
+                    Number += 1
+                    If Not ArgumentString Is Nothing Then ReturnStrings = ReturnStrings.Replace("%" & Number, ArgumentString)
                 Next
             End If
             ' The two characters " _" in a value become a line break. For example "One _Two" gives
