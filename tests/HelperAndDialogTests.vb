@@ -61,6 +61,18 @@ Public Class HelperAndDialogTests
         Assert.Equal(36.0F, Eq.AllParameters.Bandwidth)
         Assert.Equal(80.0F, Eq.AllParameters.Center)
         Assert.Equal(15.0F, Eq.AllParameters.Gain)
+
+        ' A file played by its path sounds once, in one slot.
+        Assert.True(Sound.Play(IO.Path.Combine(Dir, "bell.wav"), False))
+        Dim Slots() As Microsoft.DirectX.DirectSound.SecondaryBuffer = GetType(DXSound).GetField("tempSecBuf", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(Sound)
+        Assert.Equal(1, Slots.Count(Function(b) b IsNot Nothing AndAlso b.Status.Playing))
+        ' Disabling silences a layer that plays while its sound is stopped.
+        Dim LayerPlays As Func(Of Boolean) = Function() Enumerable.Range(0, 3).Any(Function(i) Sound.refSBLayers(Bell, i).Status.Playing)
+        Sound.Play(Bell)
+        Assert.False(Sound(Bell).Status.Playing)
+        Assert.True(LayerPlays())
+        Sound.Enabled = False
+        Assert.False(LayerPlays())
         Host.Dispose()
     End Sub
 
@@ -119,6 +131,10 @@ Public Class HelperAndDialogTests
         End Try
         Assert.Contains("> Message: logged failure", IO.File.ReadAllText(Log.PathErrorLogFile))
         Assert.False(Log.WriteErrorLogFile("relative", "errors.log"))
+        ' An exception that was never thrown has no stack trace, and is logged all the same.
+        Assert.True(Log.WriteErrorLogFile(New ApplicationException("never thrown")))
+        ' A path that can't be written reports False.
+        Assert.False(Log.WriteErrorLogFile("to a folder", NewFolder()))
     End Sub
 
     ''' <summary>

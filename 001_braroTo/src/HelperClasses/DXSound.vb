@@ -258,9 +258,9 @@ Public Class DXSound
         desc.ControlEffects = ControlEffects
         'Контроль громкости должен всегда быть активным.
         desc.ControlVolume = True
-        ' ReDim without Preserve empties every slot, so each call loads fresh buffers from the
-        ' file.
-        ReDim tempSecBuf(_LayersCount)
+        ' The slots keep their buffers, so a sound still playing can be stopped; a free slot
+        ' loads the file again.
+        ReDim Preserve tempSecBuf(_LayersCount)
         For tempInt = 0 To _LayersCount - 1
 
             'Если не один буфер не проигрывается.
@@ -284,6 +284,8 @@ Public Class DXSound
             If CurrentPosition = 0 Then
                 tempSecBuf(tempInt).Volume = (-100 + SecBufVolume) * 50
                 tempSecBuf(tempInt).Play(0, BufferPlayFlags.Default)
+                ' One slot plays the file; the others stay free for the next calls.
+                Exit For
             End If
             ' Restores the requested effects flag for the next slot.
             desc.ControlEffects = ControlEffects
@@ -426,12 +428,12 @@ Public Class DXSound
     ''' </summary>
     ''' <remarks>Естественно, плюсом обрывает все потоки проигрываемых слоёв звуков.</remarks>
     Public Sub AllStop()
-        ' Layers of a sound whose main buffer is not playing are left running.
+        ' Layers are stopped too, even when their main buffer has finished.
         For i = 0 To BuffersCount - 1
             If SB(i).Status.Playing Then
                 SB(i).Stop()
-                AllLayersStopNow(i)
             End If
+            AllLayersStopNow(i)
         Next
     End Sub
     Public Overloads Sub AllLayersStop(ByVal Index As Integer)

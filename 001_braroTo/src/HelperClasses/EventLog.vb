@@ -48,6 +48,8 @@ Public Class EventLog
         EL = New System.Diagnostics.EventLog()
         EL.WriteEntry(Source, Message, Type)
         EL.Close()
+        ' A rooted log file path gets the entry as well.
+        If CheckCorrectPath(PathErrorLogFile) Then Return WriteErrorLogFileString(Message, PathErrorLogFile)
         Return True
     End Function
 
@@ -63,8 +65,8 @@ Public Class EventLog
             SW = New StreamWriter(Path, True, System.Text.Encoding.Default)
             ' Without Multiline, ^ matches only the start of the text, so only the first line
             ' loses its indent. StackTrace is Nothing for an exception that was never thrown, and
-            ' Regex.Replace then throws.
-            StackTrace = Regex.Replace(Message.StackTrace, "^   ", "")
+            ' is then written empty.
+            StackTrace = Regex.Replace(If(Message.StackTrace, ""), "^   ", "")
             ' Continuation lines are indented under their header.
             StackTrace = Regex.Replace(StackTrace, "\n", vbNewLine & vbTab & vbTab & Space(3))
             temp = "[ " & Now.ToString & " ]" & vbNewLine & vbTab & "> Message: " & Message.Message & vbNewLine & vbTab & _
@@ -75,10 +77,12 @@ Public Class EventLog
             SW.WriteLine(temp)
         Catch ex As System.IO.IOException
             IOException = True
+        Catch ex As UnauthorizedAccessException
+            IOException = True
         Finally
             If Not SW Is Nothing Then SW.Close()
         End Try
-        ' True when written; False on an I/O error or a bad path.
+        ' True when written; False on an I/O error, a denied path or a bad path.
         Return Not IOException
     End Function
     Public Function WriteErrorLogFile(ByVal Message As Exception, ByVal Path As String) As Boolean
@@ -103,6 +107,8 @@ Public Class EventLog
             temp = "[ " & Now.ToString & " ]" & vbNewLine & vbTab & "> Message: " & Message
             SW.WriteLine(temp)
         Catch ex As System.IO.IOException
+            IOException = True
+        Catch ex As UnauthorizedAccessException
             IOException = True
         Finally
             If Not SW Is Nothing Then SW.Close()
