@@ -164,13 +164,21 @@ Public Class HelperAndDialogTests
         Assert.Equal({Late, Early}, Sorted(1, Late, Early))
         Assert.Equal({"apple", "pear"}, Sorted(2, "pear", "apple"))
         Assert.Equal({"pear", "apple"}, Sorted(2, "pear", "apple"))
+        ' An empty cell in a numeric column counts as 0.
+        Assert.Equal({"", "2", "10"}, Sorted(1, "10", "", "2"))
 
         Dim Checks As New ListView
         Checks.CheckBoxes = True
         Checks.Items.Add("off")
         Checks.Items.Add("on").Checked = True
+        Checks.Items.Add("off 2")
+        Checks.Items.Add("on 2").Checked = True
+        Checks.Items.Add("off 3")
         Dim Items As ListViewItem() = Checks.Items.Cast(Of ListViewItem)().ToArray()
         Array.Sort(Items, New ListViewSort(Checks))
+        ' Checked and unchecked rows each stand together.
+        Dim States As Boolean() = Items.Select(Function(i) i.Checked).ToArray()
+        Assert.True(States.SequenceEqual(States.OrderBy(Function(c) c)) OrElse States.SequenceEqual(States.OrderByDescending(Function(c) c)))
         Dim First As String = Items(0).Text
         Array.Sort(Items, New ListViewSort(Checks))
         Assert.NotEqual(First, Items(0).Text)
@@ -184,6 +192,10 @@ Public Class HelperAndDialogTests
         Dim Fonts As New PrivateFonts(Dir)
         Fonts.Search()
         Assert.Equal(1, Fonts.Count)
+        ' A second search holds only the fonts of the new folder.
+        Fonts.Search(NewFolder())
+        Assert.Equal(0, Fonts.Count)
+        Fonts.Search()
         Assert.Equal("DejaVu Sans", Fonts.GetFontFamilyByName("DejaVu Sans").Name)
         Dim Fallback As FontFamily = FontFamily.GenericSerif
         Assert.Same(Fallback, Fonts.GetFontFamilyByName("No Such Font", Fallback))

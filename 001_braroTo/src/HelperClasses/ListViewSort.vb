@@ -150,9 +150,9 @@ Public Class ListViewSort
         '----------------------------------------------------------------------------------------------------------------------------------------------------------------
         If TypeValue = TypeValueEnum.ItemCheckable Then
             If Direction = True Then
-                If CType(FistItem, ListViewItem).Checked = True Then Return 1
+                If CType(FistItem, ListViewItem).Checked <> CType(SecondItem, ListViewItem).Checked Then Return If(CType(FistItem, ListViewItem).Checked, 1, -1)
             Else
-                If CType(SecondItem, ListViewItem).Checked = True Then Return 1
+                If CType(FistItem, ListViewItem).Checked <> CType(SecondItem, ListViewItem).Checked Then Return If(CType(SecondItem, ListViewItem).Checked, 1, -1)
             End If
             Return Nothing
         End If
@@ -180,11 +180,12 @@ Public Class ListViewSort
         Select Case TypeValue
             '--DateTime
             Case TypeValueEnum.Date
-                ' Direction True swaps the operands, giving descending order.
+                ' Direction True swaps the operands, giving descending order. An empty cell is the
+                ' earliest date.
                 If Direction = True Then
-                    Return System.DateTime.Compare(System.DateTime.Parse(tempValue2), System.DateTime.Parse(tempValue1))
+                    Return System.DateTime.Compare(If(tempValue2 = "", Date.MinValue, System.DateTime.Parse(tempValue2)), If(tempValue1 = "", Date.MinValue, System.DateTime.Parse(tempValue1)))
                 Else
-                    Return System.DateTime.Compare(System.DateTime.Parse(tempValue1), System.DateTime.Parse(tempValue2))
+                    Return System.DateTime.Compare(If(tempValue1 = "", Date.MinValue, System.DateTime.Parse(tempValue1)), If(tempValue2 = "", Date.MinValue, System.DateTime.Parse(tempValue2)))
                 End If
 
             '--Field Size
@@ -192,9 +193,9 @@ Public Class ListViewSort
 
                 ' Splits on the space: "2 MB" gives 2 × 1024² = 2097152. Convert.ToSingle uses the
                 ' current culture, so the separator accepted by the pattern parses here. A byte
-                ' label, or no label, leaves the number as it is.
+                ' label, or no label, leaves the number as it is; an empty cell counts as 0.
                 retValues = tempValue1.Split(splChar)
-                Value1 = Convert.ToSingle(retValues(0))
+                Value1 = Convert.ToSingle("0" & retValues(0))
                 If retValues.Length = 2 Then
                     Select Case retValues(1)
                         Case Kbyte : Value1 *= 1024
@@ -204,7 +205,7 @@ Public Class ListViewSort
                 End If
 
                 retValues = tempValue2.Split(splChar)
-                Value2 = Convert.ToSingle(retValues(0))
+                Value2 = Convert.ToSingle("0" & retValues(0))
                 If retValues.Length = 2 Then
                     Select Case retValues(1)
                         Case Kbyte : Value2 *= 1024
@@ -222,11 +223,12 @@ Public Class ListViewSort
 
             Case TypeValueEnum.Digit
                 If Direction = True Then
-                    ' Values are parsed as Single, so numbers past about seven significant digits
-                    ' can compare equal: 16777217 and 16777216 both become 16777216.
-                    Return Math.Sign(Convert.ToSingle(tempValue2) - Convert.ToSingle(tempValue1))
+                    ' Values are read with Val, so an empty cell counts as 0, and kept as Single, so
+                    ' numbers past about seven significant digits can compare equal: 16777217 and
+                    ' 16777216 both become 16777216.
+                    Return Math.Sign(CSng(Val(tempValue2)) - CSng(Val(tempValue1)))
                 Else
-                    Return Math.Sign(Convert.ToSingle(tempValue1) - Convert.ToSingle(tempValue2))
+                    Return Math.Sign(CSng(Val(tempValue1)) - CSng(Val(tempValue2)))
                 End If
 
             '--Normal text

@@ -31,7 +31,7 @@ Public Class PrivateFonts
         ' matches the extension regardless of case.
         Dim F() As String = IO.Directory.GetFiles(Path, "*.TTF")
 
-        Array.Clear(colPF.Families, 0, colPF.Families.Length)
+        colPF = New System.Drawing.Text.PrivateFontCollection 'a collection can't drop fonts, so a new one starts empty
         For I As Integer = 0 To F.Length - 1
             colPF.AddFontFile(F(I))
         Next

@@ -68,7 +68,7 @@ Partial Public NotInheritable Class Helper
                 Dim Inst As New Configuration.Install.Installer
                 Inst.Installers.AddRange(New Configuration.Install.Installer() {spi, ServiceInst})
 
-                Dim Ar() As String = {Add_PathToFile}
+                Dim Ar() As String = {"/assemblypath=" & Add_PathToFile}
                 Dim CTX As New InstallContext("", Ar)
 
                 ' If any nested installer fails, TransactedInstaller rolls the others back before
