@@ -52,7 +52,18 @@ Public Class HelperClassesTests
         XMLres.MainNode.SetValue("Global", "Count", 42)
         XMLres.MainNode.SetValue("Global", "Flag", True)
         XMLres.MainNode.SetValue("Global", "Name", "some text")
+        ' A value set again keeps a Type attribute that still loads.
+        XMLres.MainNode.SetValue("Global", "Name", "some text")
+        Assert.Equal("Type", XMLres.refNative_MainNode.SelectSingleNode("Global[@Name]").Attributes(1).Name)
+        XMLres.MainNode.SetValue("Global", "Ratio", 1.5D)
+        XMLres.MainNode.CreateNamespace("Empty")
+        Assert.Equal(XMLResourceNode.TypeNameEnum.Namespace, XMLres.MainNode.IsExist(XMLres.refNative_MainNode, "Empty"))
         XMLres.Save()
+        ' A blank extension keeps the stored one, when searching and when creating.
+        XMLres.Search(Dir, "")
+        Assert.Equal(1, XMLres.CountResources)
+        XMLres.Create("Other", "Root", "Settings", False, Dir, "")
+        Assert.True(IO.File.Exists(IO.Path.Combine(Dir, "Other.xml")))
 
         Dim Again As New XMLResource(Dir)
         Again.Search()
@@ -61,6 +72,12 @@ Public Class HelperClassesTests
         Assert.Equal(True, Again.MainNode.GetValue("Global", "Flag", False))
         Assert.Equal("some text", Again.MainNode.GetValue("Global", "Name", ""))
         Assert.Equal("none", Again.MainNode.GetValue("Global", "Missing", "none"))
+        Assert.Equal(1.5D, Again.MainNode.GetValue("Global", "Ratio", 0D))
+        ' A node keeps to its own resource when another one is read.
+        Dim First As XMLResourceNode = XMLres.MainNode
+        Dim Second As XMLResourceNode = Again.MainNode
+        First.SetValue("Global", "Count", 7)
+        Assert.Equal(42, Second.GetValue("Global", "Count", 0))
     End Sub
 
 End Class

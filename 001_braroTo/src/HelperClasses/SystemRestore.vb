@@ -34,6 +34,10 @@ Partial Public NotInheritable Class Helper
             <MarshalAs(UnmanagedType.ByValTStr, SizeConst:=256)> Dim Description As String
         End Structure
 
+        ''' <summary>
+        ''' The native STATEMGRSTATUS is byte-packed: the sequence number follows the status at offset 4.
+        ''' </summary>
+        <StructLayout(LayoutKind.Sequential, Pack:=1)> _
         Structure StateStatus
             Dim Status As Integer
             Dim SequenceNumber As Long

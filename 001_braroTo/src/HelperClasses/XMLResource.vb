@@ -42,6 +42,7 @@ Public Class XMLResource
     Public Sub Search(ByVal Path As String, ByVal Extension As String)
         If Not CheckPath(Path) Then Exit Sub
         If Not CheckValue(Extension) AndAlso Not CheckValue(_Extension) Then Extension = "xml"
+        If Not CheckValue(Extension) Then Extension = _Extension
         _Path = Path
         _Extension = Extension
 
@@ -206,6 +207,7 @@ Public Class XMLResource
     End Sub
     Public Sub Create(ByVal ResourceName As String, ByVal MainNodeName As String, ByVal Comment As String, ByVal Overwrite As Boolean, ByVal Path As String, ByVal Extension As String)
         If Not CheckValue(Extension) AndAlso Not CheckValue(_Extension) Then Extension = "xml"
+        If Not CheckValue(Extension) Then Extension = _Extension
         If Not CheckValue(MainNodeName) Then MainNodeName = "resource" ' проверка главного узла по умолчанию
         ' Builds Path\ResourceName.Extension, for example "res", "en", "xml" gives "res\en.xml".
         Dim str As String = Path + "\" + ResourceName + "." + Extension
@@ -285,8 +287,8 @@ Public Class XMLResource
     End Sub
 #End Region
     ''' <summary>
-    ''' An XML element cannot be renamed in place. So a new root with the new name is built and
-    ''' every child of the old root is deep-copied into it.
+    ''' An XML element cannot be renamed in place. So a new root with the new name is built, and
+    ''' the attributes and every child of the old root are deep-copied into it.
     ''' </summary>
     Friend Sub Rename_MainNode()
         If Not _XMLRes Is Nothing AndAlso CheckValue(_MainNodeName) AndAlso Not _MainNode Is Nothing Then
@@ -294,6 +296,7 @@ Public Class XMLResource
                 ' Taken before RemoveAll. The old root is only detached, so its child list stays
                 ' readable for the copy loop.
                 Dim xnl As XmlNodeList = _MainNode.ChildNodes
+                Dim xac As XmlAttributeCollection = _MainNode.Attributes
                 Dim Count As Integer = xnl.Count - 1
                 ' This also drops the header comments and the old declaration. The rebuilt
                 ' document keeps only a utf-8 declaration, the new root and its children.
@@ -304,6 +307,9 @@ Public Class XMLResource
                 _XMLRes.InsertBefore(xmlnewDecl, _XMLRes.DocumentElement) ' в xml документ вставляем новый заголовок
                 _MainNode = _XMLRes.CreateElement(_MainNodeName) ' создаём новую ноду
                 _XMLRes.AppendChild(_MainNode) ' вставляем новую ноду как узел документа
+                For Each xa As XmlAttribute In xac
+                    _MainNode.Attributes.Append(CType(_XMLRes.ImportNode(xa, True), XmlAttribute))
+                Next
                 For i As Integer = 0 To Count 'перекидываем все дочернии ноды в основную
                     _MainNode.AppendChild(_XMLRes.ImportNode(xnl.Item(i), True))
                 Next
@@ -335,9 +341,8 @@ Public Class XMLResource
     Public ReadOnly Property MainNode() As XMLResourceNode
         Get
             Dim XMLResNode As New XMLResourceNode
-            ' Assigned through the type name, so the member is shared. Every node object sees the
-            ' last XMLResource whose MainNode was read.
-            XMLResourceNode.refXMLres = Me 'передаём себя
+            ' The node, and every node made from it, works on this resource.
+            XMLResNode.refXMLres = Me 'передаём себя
             XMLResNode._Namespace = _MainNodeName ' MainNode = RootNode
             ' The node holds the encoded name. For example "my res" becomes "my_x0020_res".
             XMLResNode._Namespace = EncodeString(_MainNodeName)

@@ -6,9 +6,9 @@ Imports System.Text.RegularExpressions
 
 Namespace HelperClasses
     ''' <summary>
-    ''' Handle on one group path inside the shared resource refXMLres. _Namespace is a
-    ''' backslash-separated path, and its first segment stands for _MainNode. Every instance works
-    ''' on the same refXMLres.
+    ''' Handle on one group path inside the resource refXMLres. _Namespace is a
+    ''' backslash-separated path, and its first segment stands for _MainNode. A child path works
+    ''' on the same refXMLres as its parent.
     ''' </summary>
     Public Class XMLResourceNode
         ''' <summary>
@@ -27,7 +27,7 @@ Namespace HelperClasses
         Private saveNamespace As String
         Private _AutoMemberNamespaceName As Boolean = True
         Friend _Namespace As String
-        Friend Shared refXMLres As XMLResource
+        Friend refXMLres As XMLResource
         Friend Sub New()
 
         End Sub
@@ -39,7 +39,7 @@ Namespace HelperClasses
         Default Public ReadOnly Property NamespaceNode(ByVal Name As String) As XMLResourceNode
             Get
                 Name = refXMLres.EncodeString(Name)
-                Dim retNamespace As New XMLResourceNode With {._Namespace = _Namespace & "\" & Name}
+                Dim retNamespace As New XMLResourceNode With {._Namespace = _Namespace & "\" & Name, .refXMLres = refXMLres}
                 Return retNamespace
             End Get
         End Property
@@ -171,10 +171,10 @@ Namespace HelperClasses
             Return SetValue([Namespace], Name, ValueName, Convert.ToString(Convert.ToInt32(Value)), Value.GetType.Name)
         End Function
         Public Function SetValue(ByVal [Namespace] As String, ByVal Name As String, ByVal ValueName As String, ByVal Value As Decimal) As Boolean
-            Return SetValue([Namespace], Name, ValueName, Convert.ToString(Convert.ToInt32(Value)), Value.GetType.Name)
+            Return SetValue([Namespace], Name, ValueName, Convert.ToString(Value), Value.GetType.Name)
         End Function
         Public Function SetValue(ByVal [Namespace] As String, ByVal Name As String, ByVal ValueName As String, ByVal Value As Single) As Boolean
-            Return SetValue([Namespace], Name, ValueName, Convert.ToString(Convert.ToInt32(Value)), Value.GetType.Name)
+            Return SetValue([Namespace], Name, ValueName, Convert.ToString(Value), Value.GetType.Name)
         End Function
         ''' <summary>
         ''' Values are joined with a trailing space: {1, 2, 3} becomes "1 2 3 ", and an empty array
@@ -288,7 +288,6 @@ Namespace HelperClasses
                 ' The update relies on the attribute order written below: the value attribute
                 ' first, then the Type attribute.
                 NewValueName.Attributes.Item(0).Value = Value
-                NewValueName.Attributes().Item(1).Prefix = typeAttrName
                 NewValueName.Attributes().Item(1).Value = TypeName
             End If
             ' Remembers the group, including Nothing, for the next call that passes no group.
@@ -359,6 +358,10 @@ Namespace HelperClasses
                         retObject = Convert.ToInt64(attr2.Value)
                     Case "Byte"
                         retObject = Convert.ToByte(attr2.Value)
+                    Case "Decimal"
+                        retObject = Convert.ToDecimal(attr2.Value)
+                    Case "Single"
+                        retObject = Convert.ToSingle(attr2.Value)
                     Case "Font"
                         ' Expects "Name Size Style": the last two words are the size and style, all
                         ' before them the name, so "Courier New 8.25 0" gives Courier New, size
@@ -710,8 +713,8 @@ Namespace HelperClasses
             Return (IsExist([Namespace], Name) = TypeNameEnum.ValueName)
         End Function
         ''' <summary>
-        ''' An element called Name that has child nodes is reported as a group. A childless one is a
-        ''' ValueName if its first attribute has the same name, otherwise a Name. With no element
+        ''' An element called Name that has child nodes or no attributes is reported as a group.
+        ''' Another childless one is a ValueName if its first attribute has the same name, otherwise a Name. With no element
         ''' called Name, the first attribute names of all children are searched.
         ''' </summary>
         Public Function IsExist(ByVal Node As XmlNode, ByVal Name As String) As TypeNameEnum
@@ -733,7 +736,7 @@ Namespace HelperClasses
                 Next
                 Return TypeNameEnum.NoFind
             Else
-                If SearchNode.HasChildNodes Then
+                If SearchNode.HasChildNodes OrElse _IsNamespace(SearchNode) Then
                     Return TypeNameEnum.Namespace
                 Else
                     If SearchNode.Attributes.Item(0).Name = Name Then
