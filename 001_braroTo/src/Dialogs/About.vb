@@ -258,6 +258,11 @@ Namespace Dialogs
           Dispose()
       End Sub
 
+      Private Sub AboutPopup_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+          ' Any other close, such as Alt+F4, clears the flag too.
+          Dialogs.About.PopupShow = 0
+      End Sub
+
       Private Sub About_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseDown
           Cursor = Cursors.SizeAll
           ' Clips the cursor so the whole form stays inside the working area. For example, with a
@@ -292,7 +297,8 @@ Namespace Dialogs
           Me.Cursor = Cursors.Default
           Left = CurLeft
           Top = CurTop
-          Cursor.Clip() = Screen.PrimaryScreen.Bounds
+          ' Clearing the clip frees the cursor on every screen.
+          Cursor.Clip() = Rectangle.Empty
       End Sub
 
       Private Sub DrawMovedBorder()
