@@ -34,6 +34,9 @@ Public Class MoreControlsTests
         Dim Combo As ComboBoxEx = CType(Host(New ComboBoxEx), ComboBoxEx)
         Combo.Items.Add("Red", Color.Red)
         Combo.Items.Add("Picture", New Bitmap(8, 8))
+        ' With nothing selected, there is no colour, and a new one goes nowhere.
+        Combo.SelectedColor = Color.Blue
+        Assert.Equal(Color.Empty, Combo.SelectedColor)
         Combo.SelectedIndex = 0
         Assert.Equal(Color.Red, Combo.SelectedColor)
         Assert.Null(Combo.SelectedImage)

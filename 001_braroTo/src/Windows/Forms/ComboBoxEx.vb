@@ -149,35 +149,40 @@ Namespace Windows.Forms
         End Property
         <Browsable(False)> Property SelectedColor() As Color
             Get
-                ' The type is matched by its name; any other value returns the default Color,
-                ' which is Color.Empty.
-                If SelectedItem._Value.GetType.Name = "Color" Then _
+                ' The type is matched by its name; any other value, or no selection, returns the
+                ' default Color, which is Color.Empty.
+                If Not SelectedItem Is Nothing AndAlso SelectedItem._Value.GetType.Name = "Color" Then _
                 Return CType(SelectedItem._Value, Color) Else Return Nothing
             End Get
             Set(ByVal Value As Color)
                 ' Replaces the value of the selected entry and repaints to show it.
+                If SelectedItem Is Nothing Then Exit Property
                 SelectedItem._Value = Value
                 Invalidate()
             End Set
         End Property
         <Browsable(False)> Property SelectedImage() As Image
             Get
-                If TypeOf SelectedItem._Value Is Image Then _
+                If Not SelectedItem Is Nothing AndAlso TypeOf SelectedItem._Value Is Image Then _
                 Return CType(SelectedItem._Value, Image) Else Return Nothing
             End Get
             Set(ByVal Value As Image)
+                If SelectedItem Is Nothing Then Exit Property
                 SelectedItem._Value = Value
                 Invalidate()
             End Set
         End Property
         ''' <summary>
-        ''' Reads and writes the selected entry's text, not the base control's edit text.
+        ''' Reads and writes the selected entry's text, not the base control's edit text. With no
+        ''' entry selected it reads Nothing and ignores writes.
         ''' </summary>
         Shadows Property Text() As String
             Get
+                If SelectedItem Is Nothing Then Return Nothing
                 Return SelectedItem._Text
             End Get
             Set(ByVal Value As String)
+                If SelectedItem Is Nothing Then Exit Property
                 SelectedItem._Text = Value
             End Set
         End Property
