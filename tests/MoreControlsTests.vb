@@ -50,6 +50,23 @@ Public Class MoreControlsTests
     End Sub
 
     <Fact>
+    Public Sub InformationField_KeepsItsFontWhenAFileFailsToLoad()
+        Dim Field As InformationField = CType(Host(New InformationField), InformationField)
+        Dim NotAFont As String = IO.Path.GetTempFileName()
+        IO.File.WriteAllText(NotAFont, "not a font")
+        Field.InterceptPathToFontFile = NotAFont
+        Assert.NotEqual(NotAFont, Field.InterceptPathToFontFile)
+        Using Shot As New Bitmap(Field.Width, Field.Height)
+            Field.DrawToBitmap(Shot, Field.ClientRectangle)
+            Dim Real As String = "/usr/share/fonts/truetype/dejavu/DejaVuSans.ttf"
+            Field.InterceptPathToFontFile = Real
+            Assert.Equal(Real, Field.InterceptPathToFontFile)
+            Field.DrawToBitmap(Shot, Field.ClientRectangle)
+        End Using
+        Field.FindForm().Close()
+    End Sub
+
+    <Fact>
     Public Sub BorderlessForm_MovesAndResizesByMouseWithinItsMinimum()
         Dim Form As New braroTo.Windows.Forms.Form
         Form.FormBorderStyle = FormBorderStyle.None

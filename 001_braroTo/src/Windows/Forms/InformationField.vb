@@ -161,16 +161,18 @@ Namespace Windows.Forms
             End Get
             Set(ByVal Value As String)
                 ' The file is first loaded into a throwaway collection, so a file that fails to
-                ' load leaves the current collection untouched.
+                ' load leaves the current collection and path untouched.
                 Dim _TestCollection As PrivateFontCollection
-                _FontPath = Value
                 If Value <> "" AndAlso Not Value Is Nothing AndAlso IO.File.Exists(Value) Then
                     Try
                         _TestCollection = New PrivateFontCollection
                         _TestCollection.AddFontFile(Value)
+                        ' Some systems take a file that is no font without an error, and add no family.
+                        If _TestCollection.Families.Length = 0 Then Exit Property
                     Catch
                         Exit Property
                     End Try
+                    _FontPath = Value
                     _PrivateFontCollection = New PrivateFontCollection
                     _PrivateFontCollection.AddFontFile(Value)
                 Else
@@ -271,6 +273,7 @@ Namespace Windows.Forms
                 _LabelFont = New Font(_PrivateFontCollection.Families(0), _PrivateFontHeight, _PrivateFontStyle)
             End If
             If Not NotToDraw Then e.Graphics.DrawString(Text, _LabelFont, _LabelBrush, _LabelrectText, _StrLabelFormat)
+            If Not _LabelFont Is Font Then _LabelFont.Dispose()
         End Sub
         Private Sub InformationField_Resize(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Resize
             ' The title bar and label rectangles depend on Width and Height, so the whole control
