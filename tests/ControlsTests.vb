@@ -53,6 +53,18 @@ Public Class ControlsTests
         Assert.Equal("99", Box.Value)
         Box.Value = "4"
         Assert.Equal("04", Box.Value)
+
+        ' Held down, the arrow steps again after ten ticks and reports the new value.
+        Dim Reported As Integer
+        AddHandler Box.ChangeValue, Sub(s, v) Reported = v
+        Mouse.Down(Box.Button1, 2, 2)
+        Dim Tick As Reflection.MethodInfo = GetType(Timer).GetMethod("OnTick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        For i As Integer = 1 To 11
+            Tick.Invoke(Box.Timer1, New Object() {EventArgs.Empty})
+        Next
+        Assert.Equal("06", Box.Value)
+        Assert.Equal(6, Reported)
+        Mouse.Up(Box.Button1, 2, 2)
         Box.FindForm().Close()
     End Sub
 

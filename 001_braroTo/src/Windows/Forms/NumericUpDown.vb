@@ -155,12 +155,14 @@ Namespace Windows.Forms
         ' A step that would reach or pass a limit is clamped to that limit, and the timer stops.
         If Compare(Pos) Then Exit Sub
         Me.TextBox1.Text = Format(Pos, "00")
+        RaiseEvent ChangeValue(Me, TextBox1.Text)
     End Sub
 
     ''' <summary>
     ''' Returns True when the next step in direction Memo would reach or pass Max or Min. In that
     ''' case it writes the limit into the text and stops the timer. ChangeValue is raised on every
-    ''' call, even when the value did not change, so one tick can raise it twice.
+    ''' call, even when the value did not change, so one tick can raise it twice before
+    ''' its step, which Timer1_Tick then reports too.
     ''' </summary>
     Private Function Compare(ByVal Value As Integer) As Boolean
         If Memo = 1 And _Max < Value + 1 Then
@@ -264,8 +266,8 @@ Namespace Windows.Forms
             Me.TextBox1.TextAlign = HorizontalAlignment.Left
             MyBase.BackColor = _BackColor
             Me.TextBox1.BackColor = _BackColor
-            Me.Button1.BackColor = _BackColor
-            Me.Button2.BackColor = _BackColor
+            Me.Button1.BackColor = _ButtonsBackColor
+            Me.Button2.BackColor = _ButtonsBackColor
         End If
         Me.TextBox1.ReadOnly = _TextBloced
     End Sub
