@@ -82,6 +82,16 @@ Public Class ControlsTests
         Assert.Equal(2, Offsets.Count)
         Assert.Equal(40 * 199 / 100.0 - 2, Offsets(0), 6)
         Assert.Equal(70 * 199 / 100.0 - 2, Offsets(1), 6)
+        ' A wider bar and a Minimum above 0 both change the scale: 50 of 20 to 100 on 399 pixels.
+        Bar.Width = 400
+        Bar.Minimum = 20
+        For i As Integer = 1 To 4
+            Bar.Value = 50
+        Next
+        Assert.Equal(30 * 399 / 80.0 - 2, Offsets.Last(), 6)
+        ' The first caption set at run time is kept.
+        Bar.Text = "Copying"
+        Assert.Equal("Copying", Bar.Text)
     End Sub
 
 End Class

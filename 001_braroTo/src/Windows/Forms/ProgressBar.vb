@@ -51,15 +51,15 @@ Namespace Windows.Forms
                MyBase.Text = v
                Me.DrawProgress()
             Else
-               ' At run time only every RefreshTextInterval-th assignment is stored, or one made
-               ' when _Value plus the counter passes Maximum. Skipped assignments are discarded,
-               ' so Text keeps the older string.
+               ' At run time only every RefreshTextInterval-th assignment is stored, counting this
+               ' one, or one made when _Value plus the counter passes Maximum. Skipped assignments
+               ' are discarded, so Text keeps the older string.
+               _RefreshTextIntervalValue += 1
                If _RefreshTextIntervalValue >= _RefreshTextInterval OrElse _Value + _RefreshTextIntervalValue > _Max Then
                   MyBase.Text = v
                   _RefreshTextIntervalValue = 0
                   Me.DrawProgress()
                End If
-               _RefreshTextIntervalValue += 1
             End If
          End Set
       End Property
@@ -140,8 +140,8 @@ Namespace Windows.Forms
             If v < 0 Then Throw New ArgumentOutOfRangeException()
 
             _Max = v
-            ' Both scale factors are set here only, and Value divides by them.
-            _ProcentValue = CDbl(v / 100)
+            ' Both scale factors span Minimum to Maximum; Value divides by them.
+            _ProcentValue = CDbl((v - _Min) / 100)
 
             Dim TempWidth As Integer
             If Border.Enabled = True Then
@@ -149,8 +149,8 @@ Namespace Windows.Forms
             Else
                TempWidth = Me.Width
             End If
-            ' The width is read at this moment, so a later resize does not change the scale.
-            _ProgressValue = CDbl(v / TempWidth)
+            ' The width is read at this moment; a resize or a new Minimum sets the scale again.
+            _ProgressValue = CDbl((v - _Min) / TempWidth)
 
             ' Setting Maximum below Minimum pulls Minimum and Value down to the new Maximum.
             If _Max < _Min Then
@@ -173,6 +173,7 @@ Namespace Windows.Forms
                _Max = v
                _Value = v
             End If
+            Maximum = _Max
          End Set
       End Property
 
@@ -201,14 +202,14 @@ Namespace Windows.Forms
             ' passes Maximum, so the final values near the end are always drawn.
             If _RefreshIntervalValue >= _RefreshInterval OrElse v + _RefreshIntervalValue > _Max Then
                _RefreshIntervalValue = 0
-               ' _ProgressValue is Maximum per pixel. With Maximum 100, width 200 and a border, it
-               ' is 100 / 199, so value 50 gives a bar of about 99.5 px. Values whose bar would be
-               ' wider than the control are not drawn.
-               If v / _ProgressValue <= Me.Width Then
-                  _ProgressResultValue = CDbl(v / _ProgressValue)
-                  ' _ProcentValue is Maximum / 100, so with Maximum 100 a value of 50 shows as
-                  ' 50%.
-                  _ProcentResultValue = CDbl(v / _ProcentValue)
+               ' _ProgressValue is the range per pixel. With Minimum 0, Maximum 100, width 200 and
+               ' a border, it is 100 / 199, so value 50 gives a bar of about 99.5 px. Values whose
+               ' bar would be wider than the control are not drawn.
+               If (v - _Min) / _ProgressValue <= Me.Width Then
+                  _ProgressResultValue = CDbl((v - _Min) / _ProgressValue)
+                  ' _ProcentValue is the range / 100, so with Minimum 0 and Maximum 100 a value of
+                  ' 50 shows as 50%.
+                  _ProcentResultValue = CDbl((v - _Min) / _ProcentValue)
                   Me.DrawProgress()
                End If
             End If
@@ -286,7 +287,9 @@ Namespace Windows.Forms
       End Sub
 
       Private Sub DrawProgress(Optional ByVal Graphics As System.Drawing.Graphics = Nothing)
-         ' With no Graphics passed, it draws straight onto the control outside the Paint cycle.
+         ' With no Graphics passed, it draws straight onto the control outside the Paint cycle,
+         ' and releases the Graphics it made at the end.
+         Dim Made As Boolean = Graphics Is Nothing
          If Graphics Is Nothing Then Graphics = Me.CreateGraphics
          Graphics.SmoothingMode = Drawing2D.SmoothingMode.None
 
@@ -352,10 +355,13 @@ Namespace Windows.Forms
             ' area.
             Graphics.DrawString(Me.Text, Me.Font, New System.Drawing.SolidBrush(Me.ForeColor), New RectangleF(4, 2, TempWidth - 10, Me.Height - 4), _SF2)
          End If
+         If Made Then Graphics.Dispose()
       End Sub
 
       Private Sub ProgressBar_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Resize
-         ' The base Refresh invalidates the control and repaints through the Paint handler.
+         ' The scale follows the new width. The base Refresh invalidates the control and repaints
+         ' through the Paint handler.
+         Maximum = _Max
          MyBase.Refresh()
       End Sub
 
