@@ -70,6 +70,19 @@ Public Class PropertiesTests
         Grid.TextBox1.Text = "-4"
         Mouse.Send(Grid.TextBox1, &H101, 0, 0, CInt(Keys.Enter))
         Assert.Equal(0, CInt(Grid.Items(3).Value))
+        ' An emptied box steps from the stored value.
+        Grid.TextBox1.Text = ""
+        Mouse.Click(Grid.Button3)
+        Assert.Equal(1, CInt(Grid.Items(3).Value))
+        Grid.FindForm().Close()
+    End Sub
+
+    <Fact>
+    Public Sub Wheel_OnAGridWithoutItemsDoesNothing()
+        NewGrid()
+        Dim Empty As New Properties
+        Grid.FindForm().Controls.Add(Empty)
+        Mouse.Send(Empty, &H20A, 10, 10, 120 << 16)
         Grid.FindForm().Close()
     End Sub
 

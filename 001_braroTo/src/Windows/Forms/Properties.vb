@@ -1187,10 +1187,10 @@ Partial Public Class Properties
 
 
     Private Sub ChangeValueForNumericUpDown(ByVal Up As Integer, ByVal Trigger As Boolean)
-        ' The text is parsed as Integer, and KeyPress limits it to digits, minus and backspace. At
-        ' a limit nothing happens and no ChangeValue is raised: with MaxValue 10 and text 10, Up =
-        ' 1 returns early.
-        Dim Value As Integer = CType(TextBox1.Text, Integer)
+        ' The text is parsed as Integer, and KeyPress limits it to digits, minus and backspace; an
+        ' empty box or a lone minus steps from the stored value. At a limit nothing happens and no
+        ' ChangeValue is raised: with MaxValue 10 and text 10, Up = 1 returns early.
+        Dim Value As Integer = If(IsNumeric(TextBox1.Text), CType(TextBox1.Text, Integer), CType(refItem.Value, Integer))
 
         'проверка макс/мин
         If Up = 1 And refItem.MaxValue < Value + 1 Or Up = -1 And refItem.MinValue > Value - 1 Then Exit Sub
@@ -1228,7 +1228,7 @@ Partial Public Class Properties
         Dim Value As Integer
 
 
-        If (refItem.Type = TypeEnum.NumericUpDown OrElse _
+        If Not refItem Is Nothing AndAlso (refItem.Type = TypeEnum.NumericUpDown OrElse _
             refItem.Type = TypeEnum.ComboBox OrElse _
             refItem.Type = TypeEnum.ComboBoxList) AndAlso _TextBoxIsFocused = 1 Then
 
