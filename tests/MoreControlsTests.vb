@@ -150,6 +150,18 @@ Public Class MoreControlsTests
         Mouse.Click(Box, Box.Width - 6, Box.Height \ 2)
         Type(Box, "Y")
         Assert.Equal("abXYd", Box.Text)
+
+        ' A shorter text set in code takes the caret back to its end.
+        Box.Text = "z"
+        Type(Box, "w")
+        Assert.Equal("zw", Box.Text)
+        ' A typed letter stays in the box, and does not press a button with that mnemonic.
+        Dim Go As New System.Windows.Forms.Button With {.Text = "&Go"}
+        Dim Pressed As Integer
+        AddHandler Go.Click, Sub() Pressed += 1
+        Box.FindForm().Controls.Add(Go)
+        Type(Box, "g")
+        Assert.Equal(0, Pressed)
         Box.FindForm().Close()
     End Sub
 

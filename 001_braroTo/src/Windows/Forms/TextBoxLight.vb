@@ -140,8 +140,9 @@ Public Class TextBoxLight
         Set(ByVal Value As String)
             MyBase.Text = Value
             SetTextRegions()
-            ' SetCursorPosition reads TextRegions(CursorCharIndex), so the caret index must still
-            ' fall inside the rebuilt regions when Text is assigned.
+            ' SetCursorPosition reads TextRegions(CursorCharIndex), so a caret past the end of a
+            ' shorter text moves back to its end.
+            If CursorCharIndex > Len(Value) Then CursorCharIndex = Len(Value)
             SetCursorPosition()
             Invalidate()
         End Set
@@ -247,7 +248,9 @@ Public Class TextBoxLight
     Private Sub CursorTimer_Tick(ByVal sender As Object, ByVal e As System.EventArgs)
         cBlinkingCursor = Not cBlinkingCursor
         ' Draws only the caret on a new Graphics instead of invalidating the whole control.
-        DrawCursor(Me.CreateGraphics)
+        Using G As Graphics = Me.CreateGraphics
+            DrawCursor(G)
+        End Using
     End Sub
 
     Private Sub TextBox_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseDown
@@ -348,8 +351,8 @@ Public Class TextBoxLight
 
 
     Protected Overloads Overrides Function ProcessDialogChar(ByVal charCode As Char) As Boolean
-        ' Only letters, digits and space are inserted; every other character is left to the base
-        ' handler alone.
+        ' Only letters, digits and space are inserted, and handled here; every other character is
+        ' left to the base handler alone.
         If Char.IsLetter(charCode) OrElse Char.IsDigit(charCode) OrElse charCode = " " Then
 
             ' Text is replaced before the index advances, so SetCursorPosition reads the regions
@@ -361,6 +364,7 @@ Public Class TextBoxLight
             SetCursorPosition()
 
             Invalidate()
+            Return True
         End If
 
         MyBase.ProcessDialogChar(charCode)
