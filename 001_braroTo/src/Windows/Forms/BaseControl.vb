@@ -237,7 +237,7 @@ Namespace Windows.Forms
         pevent.Graphics.FillRectangle(LState1, Region)
 
         'Criar regiao para imagem caso Haja
-        If Not MyBase.BackgroundImage Is Nothing AndAlso _BackgroundImageEnabled Then Dim ImageRegion As New RectangleF(Position, Position, Me.Width - Position * 2, Me.Height - Position) : pevent.Graphics.FillRectangle(New TextureBrush(MyBase.BackgroundImage, Drawing2D.WrapMode.Tile), ImageRegion)
+        If Not MyBase.BackgroundImage Is Nothing AndAlso _BackgroundImageEnabled Then Dim ImageRegion As New RectangleF(Position, Position, Me.Width - Position * 2, Me.Height - Position * 2) : pevent.Graphics.FillRectangle(New TextureBrush(MyBase.BackgroundImage, Drawing2D.WrapMode.Tile), ImageRegion)
 
     End Sub
 

@@ -221,23 +221,25 @@ Namespace Windows.Forms
             If _TextFormat.Alignment = StringAlignment.Near Then tempInt = 20 Else tempInt = 0
             e.Graphics.DrawString(Text, Font, TempBrush, _
             New RectangleF(tempInt, 2, Width, Height - 3), _TextFormat)
+            TempBrush.Dispose()
             ' The push colour shows only while a mouse button is held down.
             If IsMouseUp Then tempColor = _FillCheckBoxDefaultColor Else tempColor = _FillCheckBoxPushColor
             ' When disabled the box is filled with the back colour, so it looks empty.
             If Enabled Then TempBrush = New SolidBrush(tempColor) _
             Else : TempBrush = New SolidBrush(MyBase.BackColor)
 
-            ' As written, Far puts the box at the top and Near at the bottom. Example for Height
-            ' 20: Far 3, Center 20\2-5 = 5, Near 20-13 = 7.
+            ' As for the text, Near puts the box at the top and Far at the bottom. Example for
+            ' Height 20: Near 3, Center 20\2-5 = 5, Far 20-13 = 7.
             Select Case _CheckBoxLineAlignment
-                Case StringAlignment.Far : tempInt = 3
+                Case StringAlignment.Near : tempInt = 3
                 Case StringAlignment.Center : tempInt = Height \ 2 - 5
-                Case StringAlignment.Near : tempInt = Height - 13
+                Case StringAlignment.Far : tempInt = Height - 13
             End Select
             ' The 11 by 11 outline covers 12 pixels, one above tempInt; the 10 by 10 fill sits one
             ' pixel inside it.
-            e.Graphics.DrawRectangle(New Pen(Color.Black), 5, tempInt - 1, 11, 11)
+            e.Graphics.DrawRectangle(Pens.Black, 5, tempInt - 1, 11, 11)
             e.Graphics.FillRectangle(TempBrush, 6, tempInt, 10, 10)
+            TempBrush.Dispose()
             ' Offsets of 1 and tempInt-5 place the glyph over the box.
             If _CheckTrigger Then e.Graphics.DrawString("a", CheckedCharFont, CheckedCharBrush, 1, tempInt - 5)
             ' The border is drawn last so it stays on top of the text and box.

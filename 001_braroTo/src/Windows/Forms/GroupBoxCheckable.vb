@@ -80,6 +80,7 @@ Namespace Windows.Forms
     ' 58 + 20 = 78 px wide.
     CheckBox.Width = Size.Ceiling(tempG.MeasureString(Text, Font, Width + 30, SF)).Width
     CheckBox.Width += 20
+    tempG.Dispose()
   End Sub
   Private Sub CheckableGroupBox_EnabledChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.EnabledChanged
     CheckBox.Enabled = Enabled
@@ -99,6 +100,7 @@ Namespace Windows.Forms
     Set(ByVal Value As Color)
       _BorderColor = Value
       ' A new pen is built for each colour change so the next paint uses it.
+      BorderPen.Dispose()
       BorderPen = New Pen(Value)
       Invalidate()
     End Set
@@ -110,6 +112,7 @@ Namespace Windows.Forms
     End Get
     Set(ByVal Value As Color)
       _BorderEngraveColor = Value
+      BorderEngravePen.Dispose()
       BorderEngravePen = New Pen(Value)
       Invalidate()
     End Set

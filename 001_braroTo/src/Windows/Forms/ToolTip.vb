@@ -590,6 +590,7 @@ Namespace Windows.Forms
                 Declarations.SetWindowPos(Handle, IntPtr.Zero, refTT._Position.X, refTT._Position.Y, refTT._Width, refTT._Height, Win32.ShowWindowPosition.swpNoActivate Or Win32.ShowWindowPosition.swpShowWindow)
             End If
             ' Graphics and GetControl stay Nothing until the first popup is shown.
+            If Not refTT._Graphics Is Nothing Then refTT._Graphics.Dispose()
             refTT._Graphics = CreateGraphics
             refTT._refControl = Me
         End Sub
@@ -602,13 +603,17 @@ Namespace Windows.Forms
             If refTT._DrawBorder Then
                 ' Width - 1 and Height - 1 keep the right and bottom border lines inside the
                 ' client area.
-                pevent.Graphics.DrawRectangle(New Pen(refTT._BorderColor), 0, 0, Width - 1, Height - 1)
+                Using BorderPen As New Pen(refTT._BorderColor)
+                    pevent.Graphics.DrawRectangle(BorderPen, 0, 0, Width - 1, Height - 1)
+                End Using
             End If
             If refTT._Text IsNot Nothing AndAlso Len(refTT._Text) > 0 Then
 
                 ' For AddSize.Width = 10, OffsetText = (4, 2) and a 120 x 30 popup, the text
                 ' rectangle is (9, 2, 116, 28).
-                pevent.Graphics.DrawString(refTT._Text, refTT._Font, New SolidBrush(refTT._ForeColor), New RectangleF(refTT._AddSize.Width \ 2 + refTT._OffsetText.X, refTT._OffsetText.Y, Width - refTT._OffsetText.X, Height - refTT._OffsetText.Y), refTT.SF)
+                Using TextBrush As New SolidBrush(refTT._ForeColor)
+                    pevent.Graphics.DrawString(refTT._Text, refTT._Font, TextBrush, New RectangleF(refTT._AddSize.Width \ 2 + refTT._OffsetText.X, refTT._OffsetText.Y, Width - refTT._OffsetText.X, Height - refTT._OffsetText.Y), refTT.SF)
+                End Using
 
             End If
             MyBase.OnPaint(pevent)
