@@ -129,10 +129,10 @@ Namespace Windows.Forms
 
         Private Function UseFilter(ByVal Attributes As FileAttributes) As Boolean
             If SearchHidden Then Return True
-            ' This compares whole attribute values, not single bits. Only folders that are exactly
-            ' Hidden+Directory or Hidden+System+Directory are filtered out. Any extra flag lets
-            ' the folder through.
-            Select Case Attributes
+            ' Only the Hidden, System and Directory bits are compared, so folders that are
+            ' Hidden+Directory or Hidden+System+Directory are filtered out whatever other flags
+            ' they carry.
+            Select Case Attributes And (FileAttributes.Hidden Or FileAttributes.System Or FileAttributes.Directory)
                 Case FileAttributes.Hidden Or FileAttributes.Directory, FileAttributes.Hidden Or FileAttributes.System Or FileAttributes.Directory
                     Return False
                 Case Else
@@ -305,10 +305,13 @@ Namespace Windows.Forms
                     If e.Node.Nodes(0).Text = "" Then e.Node.Nodes(0).Remove()
                     Dim newNode As TreeNode = e.Node.Nodes.Add(Path.GetFileName(Dir))
                     ' A child gets a placeholder if it has any subfolder, hidden or not, whereas
-                    ' the drive scan applies the filter.
-                    If Directory.GetDirectories(Dir).Length > 0 Then
-                        newNode.Nodes.Add("")
-                    End If
+                    ' the drive scan applies the filter. A child that can't be read gets none.
+                    Try
+                        If Directory.GetDirectories(Dir).Length > 0 Then
+                            newNode.Nodes.Add("")
+                        End If
+                    Catch exp As Exception
+                    End Try
                 End If
             Next
         End Sub
