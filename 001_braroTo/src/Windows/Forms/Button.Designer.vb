@@ -6,7 +6,7 @@ Namespace Windows.Forms
 
 #Region "Componet Designer"
 
-        Private _omponents As System.ComponentModel.IContainer
+        Private components As System.ComponentModel.IContainer
 
 
         ' NOTE: The following procedure is required by the Component Designer
@@ -14,8 +14,8 @@ Namespace Windows.Forms
         ' using the code editor.
         Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)
             If disposing Then
-                If Not (_omponents Is Nothing) Then
-                    _omponents.Dispose()
+                If Not (components Is Nothing) Then
+                    components.Dispose()
                 End If
             End If
             MyBase.Dispose(disposing)

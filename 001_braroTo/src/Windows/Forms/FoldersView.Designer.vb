@@ -8,8 +8,8 @@ Namespace Windows.Forms
         'UserControl esegue l'override del metodo Dispose per pulire l'elenco dei componenti.
         Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)
             If disposing Then
-                If Not (_omponents Is Nothing) Then
-                    _omponents.Dispose()
+                If Not (components Is Nothing) Then
+                    components.Dispose()
                 End If
             End If
             MyBase.Dispose(disposing)
@@ -19,13 +19,13 @@ Namespace Windows.Forms
         Friend WithEvents ImageList1 As System.Windows.Forms.ImageList
 
         'Richiesto da Progettazione Windows Form
-        Private _omponents As System.ComponentModel.IContainer
+        Private components As System.ComponentModel.IContainer
 
         <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
-            Me._omponents = New System.ComponentModel.Container
+            Me.components = New System.ComponentModel.Container
             Dim resources As System.Resources.ResourceManager = New System.Resources.ResourceManager(GetType(FoldersView))
             Me.TreeView1 = New System.Windows.Forms.TreeView
-            Me.ImageList1 = New System.Windows.Forms.ImageList(Me._omponents)
+            Me.ImageList1 = New System.Windows.Forms.ImageList(Me.components)
             Me.SuspendLayout()
             '
             'TreeView1

@@ -3,11 +3,11 @@ Namespace Windows.Forms
 		Inherits BaseControl
 
 #Region "Designer Code 1"
-		Private _omponents As System.ComponentModel.IContainer
+		Private components As System.ComponentModel.IContainer
 		Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)
 			If disposing Then
-				If _omponents IsNot Nothing Then
-					_omponents.Dispose()
+				If components IsNot Nothing Then
+					components.Dispose()
 				End If
 			End If
 			MyBase.Dispose(disposing)
