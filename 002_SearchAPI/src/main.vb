@@ -16,7 +16,7 @@ Public Class main
     ''' <summary>
     ''' True when the last filter found items; read by CreatePopupList.
     ''' </summary>
-    Dim IsSerghed As Boolean
+    Dim IsSearched As Boolean
     ''' <summary>
     ''' Pixel width of the typed text, used to place the popup.
     ''' </summary>
@@ -35,7 +35,7 @@ Public Class main
     ''' Status bar prefixes read from the language file.
     ''' </summary>
     Private Structure LangStructure
-        Dim AllSerghed As String
+        Dim AllSearched As String
         Dim FoundOnFilter As String
     End Structure
 #End Region
@@ -49,7 +49,7 @@ Public Class main
 
     Private Sub main_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         Dim group As String = "Global"
-        ' These keys and groups must match the ones read back in Form1_Load.
+        ' These keys and groups must match the ones read back in main_Load.
         ' Nothing is saved when the program stopped at start for want of a language file.
         If XMLres Is Nothing Then Exit Sub
         XMLres.MainNode.SetValue(group, "CB1", Me.ToolStripComboBox1.SelectedIndex)
@@ -62,7 +62,7 @@ Public Class main
         XMLres.Save()
     End Sub
 
-    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub main_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Popup = New Popup(Me)
         Dim group As String = "Global"
 
@@ -106,7 +106,7 @@ Public Class main
         Me.ComboBox1.SelectedIndex = 0
         Me.ComboBox2.SelectedIndex = 1
         Me.AllowClosePopup = True
-        IsSerghed = True
+        IsSearched = True
     End Sub
 
     Private Sub SetLanguage(ByVal sender As Object, ByVal e As EventArgs)
@@ -161,7 +161,7 @@ Public Class main
 
         Me.ToolStripProgressBar1.Visible = False
         Me.Cursor = Cursors.Default
-        Me.ToolStripStatusLabel1.Text = Lang.AllSerghed & ": " & Convert.ToString(Me.ComboBox4.Items.Count)
+        Me.ToolStripStatusLabel1.Text = Lang.AllSearched & ": " & Convert.ToString(Me.ComboBox4.Items.Count)
         Me.ComboBox4.ForeColor = Color.Black
     End Sub
 
@@ -221,7 +221,7 @@ Public Class main
     End Sub
 
     Private Sub CreateCode()
-        ' fontRTB is set late in Form1_Load, but setting the combobox indexes earlier already
+        ' fontRTB is set late in main_Load, but setting the combobox indexes earlier already
         ' raises CreateCode; nothing is built until the font is loaded.
         If fontRTB Is Nothing Then Exit Sub
 
@@ -423,9 +423,9 @@ Public Class main
             Next
 
             If newItems Is Nothing OrElse newItems.Length = 0 Then
-                ' On the first keystroke without a match, the popup shows the full list. IsSerghed
+                ' On the first keystroke without a match, the popup shows the full list. IsSearched
                 ' then stays False, so later keystrokes without a match do not rebuild it.
-                If IsSerghed Then
+                If IsSearched Then
                     ReDim newItems(max)
                     For i = 0 To max
                         newItems(i) = Convert.ToString(Me.ComboBox4.Items(i))
@@ -433,13 +433,13 @@ Public Class main
                     Popup.UpdateList(newItems, Me.ComboBox4.Text)
                 End If
 
-                IsSerghed = False
+                IsSearched = False
                 Me.ComboBox4.ForeColor = Color.Red
                 Me.ToolStripStatusLabel2.Text = Lang.FoundOnFilter & ": " & 0
 
             Else
                 Me.ComboBox4.ForeColor = Color.Black
-                IsSerghed = True
+                IsSearched = True
                 Popup.UpdateList(newItems, Me.ComboBox4.Text)
                 Me.ToolStripStatusLabel2.Text = Lang.FoundOnFilter & ": " & Convert.ToString(newItems.Length)
 
@@ -667,7 +667,7 @@ Public Class main
 
         'Статус бар
         ' Read before the list refill below, which writes them into the status bar.
-        Lang.AllSerghed = Res.GetString("10", Lang_G)
+        Lang.AllSearched = Res.GetString("10", Lang_G)
         Lang.FoundOnFilter = Res.GetString("11")
 
         'Комбобокс

@@ -52,7 +52,7 @@ Public Class MenuImagesAndCheckBoxsPlace
     Friend _OwnerDraw As Boolean
     Friend _Transparent As Boolean
     Friend _Enabled As Boolean
-    Friend _SeparaterainImage As Boolean
+    Friend _SprainImage As Boolean
     Friend _DrawRectangleUnderImages As Boolean
     Friend _Width As Integer
     Friend _DrawType As DrawTypeEnum
@@ -138,10 +138,10 @@ Public Class MenuImagesAndCheckBoxsPlace
     End Property
     Public Property SprainImage() As Boolean
         Get
-            Return _SeparaterainImage
+            Return _SprainImage
         End Get
         Set(ByVal Value As Boolean)
-            _SeparaterainImage = Value
+            _SprainImage = Value
         End Set
     End Property
     Public Property DrawType() As DrawTypeEnum

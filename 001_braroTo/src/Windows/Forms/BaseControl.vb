@@ -224,17 +224,17 @@ Namespace Windows.Forms
         Dim Region As New Rectangle(Position, Position, Me.Width - Position * 2, Me.Height - Position * 2)
 
         ''''''''''''''''''''''OPÇÕES DE DESENHO
-        Dim LState1 As Brush
+        Dim BackgroundBrush As Brush
         ' LinearGradientBrush throws ArgumentException for a rectangle with zero width or height,
         ' so the gradient path needs a non-empty paint area. The solid path has no such limit.
         If BackgroundLineGradientSolid.Enabled Then
-            LState1 = New Drawing2D.LinearGradientBrush(Region, _BackgroundLineGradiendSolid.StartColor, _BackgroundLineGradiendSolid.EndColor, _BackgroundLineGradiendSolid.Mode)
+            BackgroundBrush = New Drawing2D.LinearGradientBrush(Region, _BackgroundLineGradiendSolid.StartColor, _BackgroundLineGradiendSolid.EndColor, _BackgroundLineGradiendSolid.Mode)
         Else
-            LState1 = New SolidBrush(BackColor)
+            BackgroundBrush = New SolidBrush(BackColor)
         End If
 
         'Pintar Background 
-        pevent.Graphics.FillRectangle(LState1, Region)
+        pevent.Graphics.FillRectangle(BackgroundBrush, Region)
 
         'Criar regiao para imagem caso Haja
         If Not MyBase.BackgroundImage Is Nothing AndAlso _BackgroundImageEnabled Then Dim ImageRegion As New RectangleF(Position, Position, Me.Width - Position * 2, Me.Height - Position * 2) : pevent.Graphics.FillRectangle(New TextureBrush(MyBase.BackgroundImage, Drawing2D.WrapMode.Tile), ImageRegion)

@@ -23,7 +23,7 @@ Namespace Windows.Forms
             'set style bits
             SetStyle(ControlStyles.AllPaintingInWmPaint Or ControlStyles.OptimizedDoubleBuffer Or ControlStyles.UserPaint, True)
 
-            AddHandler MyBase.MouseDown, AddressOf Form1_MouseDown
+            AddHandler MyBase.MouseDown, AddressOf Form_MouseDown
             AddHandler MyBase.Resize, AddressOf Form_Resize
         End Sub
 
@@ -48,7 +48,7 @@ Namespace Windows.Forms
         ''' starts a resize on an edge, or a move from a sensor rectangle (anywhere when none is
         ''' set); the pending frame is drawn once.
         ''' </summary>
-        Private Sub Form1_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        Private Sub Form_MouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs)
             If Me.FormBorderStyle <> System.Windows.Forms.FormBorderStyle.None OrElse e.Button <> System.Windows.Forms.MouseButtons.Left Then Exit Sub
             SaveCursorOnMove = e.Location
             tempInt = Me.Left
@@ -77,7 +77,7 @@ Namespace Windows.Forms
             Me.Invalidate()
         End Sub
 
-        Private Sub Form1_MouseUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseUp
+        Private Sub Form_MouseUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseUp
             If Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.None Then
                 ' A tempInt2 of -1 means there is nothing to apply. It is reset to 0 at the end of
                 ' every release.
@@ -98,7 +98,7 @@ Namespace Windows.Forms
             tempInt2 = 0
         End Sub
 
-        Private Sub Form1_MouseMove(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseMove
+        Private Sub Form_MouseMove(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseMove
             If Me.FormBorderStyle <> System.Windows.Forms.FormBorderStyle.None Then Exit Sub
             ' FormMove=1 means the window is being moved, 0 means hovering, and any other value
             ' means resizing with the left button held.

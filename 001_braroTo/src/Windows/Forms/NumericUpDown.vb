@@ -26,7 +26,7 @@ Namespace Windows.Forms
         Me.Button1.Width = 16
         Me.Button2.Width = 16
         Me.TextBox1.Text = "00"
-        Geper = 0.5
+        StepMultiplier = 0.5
         TextBox1.ContextMenu = New ContextMenu
         ' Resize then raises this to at least 20 and makes it even.
         Me.Height = TextBox1.Font.Height + 4
@@ -134,10 +134,10 @@ Namespace Windows.Forms
         ' Releasing a button resets the tick count and the multiplier, so the next hold starts
         ' with the same delay.
         Generate = 0
-        Geper = 0.5
+        StepMultiplier = 0.5
         Timer1.Enabled = False
     End Sub
-    Private Geper As Double
+    Private StepMultiplier As Double
     ''' <summary>
     ''' Runs while an arrow is held. Ticks 1 to 9 do nothing, which gives a delay before repeating
     ''' starts. From tick 11 the step multiplier grows 5% per tick. Steps round with CInt, so on
@@ -150,8 +150,8 @@ Namespace Windows.Forms
         If Compare(Pos) Then Exit Sub
         Generate += 1
         If Generate < 10 Then Exit Sub
-        If Generate > 10 Then Geper *= 1.05
-        Pos += CInt(Memo * Geper)
+        If Generate > 10 Then StepMultiplier *= 1.05
+        Pos += CInt(Memo * StepMultiplier)
         ' A step that would reach or pass a limit is clamped to that limit, and the timer stops.
         If Compare(Pos) Then Exit Sub
         Me.TextBox1.Text = Format(Pos, "00")

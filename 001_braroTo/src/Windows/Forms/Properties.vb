@@ -64,7 +64,7 @@ Partial Public Class Properties
             ' An empty collection resets the first-paint flag and the scroll position, so the next
             ' paint selects item 0 again once items are added.
             If _Col Is Nothing OrElse _Col.Count = 0 Then
-                _OnlyFistDrawControl = 0 'для обновления естесственно
+                _OnlyFirstDrawControl = 0 'для обновления естесственно
                 VScrollBar1.Value = 0
             End If
             Return _Col
@@ -76,7 +76,7 @@ Partial Public Class Properties
     ''' </summary>
     Private _ReadOnly As Byte
     Private _SelectPanel As Byte
-    Private _OnlyFistDrawControl As Byte
+    Private _OnlyFirstDrawControl As Byte
 #End Region
 
 #Region "Events Raised"
@@ -116,7 +116,7 @@ Partial Public Class Properties
 #End Region
 
     Private refItem As PropertiesItem
-    Private _GiperValue As Double
+    Private _StepMultiplier As Double
 #Region "Accessing"
     ''' <summary>
     ''' Selects which editor ShowControl shows and how DrawText formats the value.
@@ -187,7 +187,7 @@ Partial Public Class Properties
                 ' Properties_Load, so a change reaches only the drawn texts and later dialog
                 ' titles.
                 _LanguageStrings = Value
-                _OnlyFistDrawControl = 0
+                _OnlyFirstDrawControl = 0
 
                 Refresh()
             End If
@@ -286,10 +286,10 @@ Partial Public Class Properties
     End Sub
 
     Private Sub Panel1_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Panel1.Paint
-        ' Runs once per reset of _OnlyFistDrawControl. The first paint with items selects row 0,
+        ' Runs once per reset of _OnlyFirstDrawControl. The first paint with items selects row 0,
         ' shows its editor and focuses Panel1; design mode skips it.
-        If _OnlyFistDrawControl = 0 AndAlso Not Me.DesignMode AndAlso _Col IsNot Nothing AndAlso _Col.Count > 0 Then
-            _OnlyFistDrawControl = 1
+        If _OnlyFirstDrawControl = 0 AndAlso Not Me.DesignMode AndAlso _Col IsNot Nothing AndAlso _Col.Count > 0 Then
+            _OnlyFirstDrawControl = 1
             _CursorIndex = 0
             refItem = _Col(0)
             ShowControl()
@@ -815,7 +815,7 @@ Partial Public Class Properties
 #Region "Loading and http://www.sql.ru/forum/actualthread.aspx?tid=267403"
     Private Sub Properties_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         _SelectPanel = 1
-        _GiperValue = 1
+        _StepMultiplier = 1
 
         ' The item order fixes the indexes used by CheckMenuItemLabelEdit.
         With DefMenu
@@ -1131,10 +1131,10 @@ Partial Public Class Properties
         If _GeneratedValue < 10 Then
             Exit Sub
         ElseIf _GeneratedValue > 10 Then
-            _GiperValue *= 1.04
+            _StepMultiplier *= 1.04
         End If
 
-        t += CType(_MemoryDirectionValue * _GiperValue, Integer)
+        t += CType(_MemoryDirectionValue * _StepMultiplier, Integer)
 
         If Compare(t) Then Exit Sub
         SetValue(t)
@@ -1389,7 +1389,7 @@ Partial Public Class Properties
     Private Sub Button3_4_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Button3.MouseUp, Button4.MouseUp
         Timer1.Enabled = False
         _GeneratedValue = 0
-        _GiperValue = 1
+        _StepMultiplier = 1
     End Sub
 
     Private Sub Properties_FontChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.FontChanged
