@@ -54,7 +54,7 @@ Public Class ListViewSort
         Try
             ' Detection looks at row 0 only. Every other row in the column must parse the same way
             ' or Compare throws during the sort.
-            Dim TestD As DateTime = DateTime.Parse(refLV.Items(0).SubItems(IndexColumn).Text)
+            DateTime.Parse(refLV.Items(0).SubItems(IndexColumn).Text)
             TypeValue = TypeValueEnum.Date
         Catch Ex As Exception
             '--Detect Field Size
@@ -109,7 +109,7 @@ Public Class ListViewSort
         '--Detect Value-------------------------------------------------------------------------------------------------------------------------------------------------
         '--Detect Date
         Try
-            Dim TestD As DateTime = DateTime.Parse(refLV.Items(0).SubItems(IndexColumn).Text.Substring(_StartIndexInSearchString, _SearchStringLength))
+            DateTime.Parse(refLV.Items(0).SubItems(IndexColumn).Text.Substring(_StartIndexInSearchString, _SearchStringLength))
             TypeValue = TypeValueEnum.Date
         Catch Ex As Exception
             '--Detect Field Size
@@ -146,13 +146,13 @@ Public Class ListViewSort
         DS = Application.CurrentCulture.NumberFormat.CurrencyDecimalSeparator
     End Sub
 
-    Public Function Compare(ByVal FistItem As Object, ByVal SecondItem As Object) As Integer Implements IComparer.Compare
+    Public Function Compare(ByVal FirstItem As Object, ByVal SecondItem As Object) As Integer Implements IComparer.Compare
         '----------------------------------------------------------------------------------------------------------------------------------------------------------------
         If TypeValue = TypeValueEnum.ItemCheckable Then
             If Direction = True Then
-                If CType(FistItem, ListViewItem).Checked <> CType(SecondItem, ListViewItem).Checked Then Return If(CType(FistItem, ListViewItem).Checked, 1, -1)
+                If CType(FirstItem, ListViewItem).Checked <> CType(SecondItem, ListViewItem).Checked Then Return If(CType(FirstItem, ListViewItem).Checked, 1, -1)
             Else
-                If CType(FistItem, ListViewItem).Checked <> CType(SecondItem, ListViewItem).Checked Then Return If(CType(SecondItem, ListViewItem).Checked, 1, -1)
+                If CType(FirstItem, ListViewItem).Checked <> CType(SecondItem, ListViewItem).Checked Then Return If(CType(SecondItem, ListViewItem).Checked, 1, -1)
             End If
             Return Nothing
         End If
@@ -160,18 +160,18 @@ Public Class ListViewSort
         'Get text for compare by Index
         If IndexColumn = 0 Then
             If _StartIndexInSearchString = -1 Then
-                tempValue1 = CType(FistItem, ListViewItem).Text
+                tempValue1 = CType(FirstItem, ListViewItem).Text
                 tempValue2 = CType(SecondItem, ListViewItem).Text
             Else
-                tempValue1 = CType(FistItem, ListViewItem).Text.Substring(_StartIndexInSearchString, _SearchStringLength)
+                tempValue1 = CType(FirstItem, ListViewItem).Text.Substring(_StartIndexInSearchString, _SearchStringLength)
                 tempValue2 = CType(SecondItem, ListViewItem).Text.Substring(_StartIndexInSearchString, _SearchStringLength)
             End If
         Else
             If _StartIndexInSearchString = -1 Then
-                tempValue1 = CType(FistItem, ListViewItem).SubItems(IndexColumn).Text
+                tempValue1 = CType(FirstItem, ListViewItem).SubItems(IndexColumn).Text
                 tempValue2 = CType(SecondItem, ListViewItem).SubItems(IndexColumn).Text
             Else
-                tempValue1 = CType(FistItem, ListViewItem).SubItems(IndexColumn).Text.Substring(_StartIndexInSearchString, _SearchStringLength)
+                tempValue1 = CType(FirstItem, ListViewItem).SubItems(IndexColumn).Text.Substring(_StartIndexInSearchString, _SearchStringLength)
                 tempValue2 = CType(SecondItem, ListViewItem).SubItems(IndexColumn).Text.Substring(_StartIndexInSearchString, _SearchStringLength)
             End If
         End If

@@ -165,7 +165,6 @@ Public Class XMLResource
         For i As Integer = 0 To _AllResourcesName.Length - 1
             If _AllResourcesName(i) = Name Then
                 Index = i
-                Dim Fnd As Byte = 1
                 Return True
             End If
         Next

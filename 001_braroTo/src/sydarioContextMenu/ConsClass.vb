@@ -489,8 +489,8 @@ Namespace sydarioContextMenu
         ' only after an indexed read. An out-of-range index throws ArgumentOutOfRangeException
         ' from ArrayList.
         Item = CType(ColMI(Index), MenuItem)
-        CType(Item, MenuItem)._Index = Index
-        CType(Item, MenuItem).compCM = refCM
+        Item._Index = Index
+        Item.compCM = refCM
       End Get
     End Property
 
@@ -848,7 +848,7 @@ Namespace sydarioContextMenu
         '  Assigne a Win32 style Caption for debug.
         cp.Caption = "sydarioContextMenu(PopupWindow)"
         ' ### NOTE ###  WS_POPUP (Window style) 
-        cp.Style = &H80000000 Or (cp.Style And &H10000000)
+        cp.Style = Win32.WindowStyles.wsPopUp Or (cp.Style And Win32.WindowStyles.wsVisible)
         ' ### NOTE ###  (WS_EX_TOPMOST (Extendend style) - WS_EX_TOOLWINDOW (Extended style))
         '  Note that WS_CHILD if excluded by the popupstyle. 
         cp.ExStyle = WS_EX_TOPMOST + WS_EX_TOOLWINDOW

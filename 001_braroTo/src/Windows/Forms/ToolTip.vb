@@ -624,7 +624,7 @@ Namespace Windows.Forms
                 Dim cp As System.Windows.Forms.CreateParams = MyBase.CreateParams
                 cp.Caption = "sydarioToolTip(NativeWindow)"
                 ' Of the base style only WS_VISIBLE is kept next to WS_POPUP.
-                cp.Style = &H80000000 Or (cp.Style And &H10000000)
+                cp.Style = Win32.WindowStyles.wsPopUp Or (cp.Style And Win32.WindowStyles.wsVisible)
                 ' Keeps the popup above other windows. As a tool window, it gets no taskbar
                 ' button.
                 cp.ExStyle = Win32.WindowStylesEx.wsTopMost Or Win32.WindowStylesEx.wsToolWindow
@@ -671,9 +671,9 @@ Namespace Windows.Forms
         End Sub
 
         Protected Overrides Sub WndProc(ByRef m As System.Windows.Forms.Message)
-            ' This one message is answered with a result of 3 and never reaches the base WndProc.
+            ' WM_MOUSEACTIVATE is answered with MA_NOACTIVATE and never reaches the base WndProc.
             If m.Msg = &H21 Then
-                m.Result = New IntPtr(3)
+                m.Result = New IntPtr(Win32.MouseActivations.maNoActivate)
             Else
                 MyBase.WndProc(m)
             End If
