@@ -39,8 +39,7 @@ Namespace HelperClasses
         Default Public ReadOnly Property NamespaceNode(ByVal Name As String) As XMLResourceNode
             Get
                 Name = refXMLres.EncodeString(Name)
-                Dim retNamespace As New XMLResourceNode With {._Namespace = _Namespace & "\" & Name, .refXMLres = refXMLres}
-                Return retNamespace
+                Return New XMLResourceNode With {._Namespace = _Namespace & "\" & Name, .refXMLres = refXMLres}
             End Get
         End Property
         ''' <summary>
